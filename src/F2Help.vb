@@ -61,7 +61,7 @@ Public Module F2Help
   End Class
 
   Public Sub GetDataReader(ByVal strSql As String, Optional ByVal ForDB As Databases = Databases.Hospital)
-    If DbType = DBType.ORACLE Then
+    If DbType = DatabaseType.eOracle Then
       If ForDB = Databases.Hospital Then
         cmd = New OracleClient.OracleCommand(strSql, cnn)
       ElseIf ForDB = Databases.Pharma Then
@@ -78,7 +78,7 @@ Public Module F2Help
       End If
 
       dr = drOra
-    Else '=DBType.SQLSERVER
+    Else '=DatabaseType.eSqlServer
       If ForDB = Databases.Hospital Then
         cmd = New SqlClient.SqlCommand(strSql, cnn)
       ElseIf ForDB = Databases.Pharma Then
@@ -104,7 +104,7 @@ Public Module F2Help
   Public Function GetDataReaderObj(ByVal strSql As String, Optional ByVal ForDB As Databases = Databases.Hospital)
     Dim d As Object
 
-    If DbType = DBType.ORACLE Then
+    If DbType = DatabaseType.eOracle Then
       If ForDB = Databases.Hospital Then
         cmd = New OracleClient.OracleCommand(strSql, cnn)
       ElseIf ForDB = Databases.Pharma Then
@@ -120,7 +120,7 @@ Public Module F2Help
         cmd.Transaction = tranORA
       End If
       d = drOra
-    Else '=DBType.SQLSERVER
+    Else '=DatabaseType.eSqlServer
       If ForDB = Databases.Hospital Then
         cmd = New SqlClient.SqlCommand(strSql, cnn)
       ElseIf ForDB = Databases.Pharma Then
@@ -145,7 +145,7 @@ Public Module F2Help
 
 
   Public Function GetDataset(ByVal strSql As String, Optional ByVal ForDB As Databases = Databases.Hospital) As DataSet
-    If DbType = DBType.ORACLE Then
+    If DbType = DatabaseType.eOracle Then
       If ForDB = Databases.Hospital Then
         cmd = New OracleClient.OracleCommand(strSql, cnn)
       ElseIf ForDB = Databases.Pharma Then
@@ -161,7 +161,7 @@ Public Module F2Help
         cmd.transaction = tranORA
       End If
       ada = New OracleClient.OracleDataAdapter(cmd)
-    Else '=DBType.SQLSERVER
+    Else '=DatabaseType.eSqlServer
       If ForDB = Databases.Hospital Then
         cmd = New SqlClient.SqlCommand(strSql, cnn)
       ElseIf ForDB = Databases.Pharma Then
@@ -185,9 +185,9 @@ Public Module F2Help
   End Function
 
   Public Function UpdateDataAdapter(ds As DataSet) As Boolean
-    If DbType = DBType.ORACLE Then
+    If DbType = DatabaseType.eOracle Then
       Dim odad As New OracleClient.OracleCommandBuilder(ada)
-    ElseIf DbType = DBType.SQLSERVER Then
+    ElseIf DbType = DatabaseType.eSqlServer Then
       Dim sqldad As New SqlClient.SqlCommandBuilder(ada)
     End If
     ada.Update(ds)
@@ -195,7 +195,7 @@ Public Module F2Help
   End Function
 
   Public Function ExecuteQuery(ByVal strSql As String, Optional ByVal ForDB As Databases = Databases.Hospital) As Integer
-    If DbType = DBType.ORACLE Then
+    If DbType = DatabaseType.eOracle Then
       If ForDB = Databases.Hospital Then
         cmd = New OracleClient.OracleCommand(strSql, cnn)
       ElseIf ForDB = Databases.Pharma Then
@@ -210,7 +210,7 @@ Public Module F2Help
       If m_bTransactional = "Y" Then
         cmd.transaction = tranORA
       End If
-    Else '=DBType.SQLSERVER
+    Else '=DatabaseType.eSqlServer
       If ForDB = Databases.Hospital Then
         cmd = New SqlClient.SqlCommand(strSql, cnn)
       ElseIf ForDB = Databases.Pharma Then

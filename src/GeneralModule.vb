@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports System.Windows.Forms
 Imports Microsoft.VisualBasic.Compatibility
 
-Module GeneralModule
+Public Module GeneralModule
 
     Public Mysql As String
     Public gv_merrcode, gv_mmodcode As Integer
@@ -196,9 +196,9 @@ Module GeneralModule
     End Sub
 
     Public Function GetDate() As Date
-        If DbType = DbTypes.OraDb Then
+        If DbType = DatabaseType.eOracle Then
             Mysql = "select sysdate from dual"
-        ElseIf DbType = DbTypes.sqldb Then
+        ElseIf DbType = DatabaseType.eSqlServer Then
             Mysql = "select convert(char,getdate(),103)"
         End If
         Dim ds As New DataSet
@@ -210,9 +210,9 @@ Module GeneralModule
     End Function
     Public Function GetTime() As String
         Dim strTime As String
-        If DbType = DbTypes.OraDb Then
+        If DbType = DatabaseType.eOracle Then
             Mysql = "select sysdate from dual"
-        ElseIf DbType = DbTypes.sqldb Then
+        ElseIf DbType = DatabaseType.eSqlServer Then
             Mysql = "select convert(char,getdate(),108)"
         End If
         Dim ds As New DataSet
@@ -271,37 +271,37 @@ Module GeneralModule
 
         Select Case Month(dt)
             Case 1, 3, 5, 7, 8, 10, 12
-                If Day(dt) > Day(dt1) Then
-                    intDV = 31 - Day(dt) + Day(dt1)
+                If DateAndTime.Day(dt) > DateAndTime.Day(dt1) Then
+                    intDV = 31 - DateAndTime.Day(dt) + DateAndTime.Day(dt1)
                 Else
-                    intDV = Day(dt) - Day(dt1)
+                    intDV = DateAndTime.Day(dt) - DateAndTime.Day(dt1)
                 End If
 
             Case 2
                 If Year(dt) Mod 4 = 0 Then
-                    If Day(dt) > Day(dt1) Then
-                        intDV = 29 - Day(dt) + Day(dt1)
+                    If DateAndTime.Day(dt) > DateAndTime.Day(dt1) Then
+                        intDV = 29 - DateAndTime.Day(dt) + DateAndTime.Day(dt1)
                     Else
-                        intDV = Day(dt) - Day(dt1)
+                        intDV = DateAndTime.Day(dt) - DateAndTime.Day(dt1)
                     End If
                 Else
-                    If Day(dt) > Day(dt1) Then
-                        intDV = 28 - Day(dt) + Day(dt1)
+                    If DateAndTime.Day(dt) > DateAndTime.Day(dt1) Then
+                        intDV = 28 - DateAndTime.Day(dt) + DateAndTime.Day(dt1)
                     Else
-                        intDV = Day(dt) - Day(dt1)
+                        intDV = DateAndTime.Day(dt) - DateAndTime.Day(dt1)
                     End If
 
                 End If
             Case 4, 6, 9, 11
-                If Day(dt) > Day(dt1) Then
-                    intDV = 30 - Day(dt) + Day(dt1)
+                If DateAndTime.Day(dt) > DateAndTime.Day(dt1) Then
+                    intDV = 30 - DateAndTime.Day(dt) + DateAndTime.Day(dt1)
                 Else
-                    intDV = Day(dt) - Day(dt1)
+                    intDV = DateAndTime.Day(dt) - DateAndTime.Day(dt1)
                 End If
 
         End Select
 
-        If Day(dt) > Day(dt1) Then
+        If DateAndTime.Day(dt) > DateAndTime.Day(dt1) Then
             intMV = intMV - 1
         Else
             intMV = intMV
@@ -383,7 +383,7 @@ Module GeneralModule
 
                                     intYear = Year(Date.Today())
                                     intMonth = Month(Date.Today())
-                                    Day1 = Day(Date.Today())
+                                    Day1 = DateAndTime.Day(Date.Today())
 
                                     Select Case intMonth
                                         Case 1
@@ -1173,7 +1173,7 @@ ExitGetYMD:
 
     Public Function GetServerDateTime() As Date
         Dim ds As New DataSet
-        If DbType = DbTypes.OraDb Then
+        If DbType = DatabaseType.eOracle Then
             Mysql = "select sysdate from dual"
         Else
             Mysql = "select GetDate()"
