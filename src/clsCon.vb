@@ -247,6 +247,8 @@ Public Class clsCon
 
         cnn.close()
         cnn.dispose()
+        cnnHospital.close()
+        cnnHospital.dispose()
         cnnPayroll.close()
         cnnPayroll.dispose()
         cnnFA.close()

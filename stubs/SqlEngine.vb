@@ -20,10 +20,6 @@ Namespace SqlServerStandIn
             _server = server
             _db = New SqliteConnection("Data Source=" & server.DatabaseFile & ";Default Timeout=10")
             _db.Open()
-            Using c As SqliteCommand = _db.CreateCommand()
-                c.CommandText = "PRAGMA journal_mode=WAL"
-                c.ExecuteNonQuery()
-            End Using
         End Sub
 
         Public Sub Close()
@@ -40,6 +36,7 @@ Namespace SqlServerStandIn
         End Sub
 
         Public Sub RunBatch(ByVal text As String, ByVal w As TdsWriter)
+            If Environment.GetEnvironmentVariable("TDS_TRACE") <> "" Then Console.Error.WriteLine("BATCH: " & text)
             Try
                 RunStatements(text, New Dictionary(Of String, Object), w, &HFD)
                 w.Done(&HFD, 0, 0, 0)
@@ -144,6 +141,8 @@ Namespace SqlServerStandIn
                 _server.Procedures(name.Substring(name.LastIndexOf("."c) + 1)) = proc
                 Return
             End If
+            ' SqlClient appends its SET options to the statement without a semicolon.
+            text = Regex.Replace(text, "\s(SET\s+(FMTONLY|NO_BROWSETABLE)\s)", ";$1", RegexOptions.IgnoreCase)
             For Each statement As String In SplitTop(text, ";"c)
                 RunStatement(statement.Trim(), vars, w, doneToken)
             Next

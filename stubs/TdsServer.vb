@@ -25,6 +25,7 @@ Namespace SqlServerStandIn
             Me.DatabaseFile = databaseFile
             If File.Exists(databaseFile) Then File.Delete(databaseFile)
             Dim engine As New SqlEngine(Me)
+            engine.RunScript("PRAGMA journal_mode=WAL")
             For Each script As String In scripts
                 engine.RunScript(File.ReadAllText(script))
             Next
@@ -99,9 +100,8 @@ Namespace SqlServerStandIn
                         If (header(0) And 1) = 1 Then Dispatch(first(0), _plain)
                     End If
                 Loop
-            Catch ex As EndOfStreamException
-            Catch ex As IOException
-            Catch ex As ObjectDisposedException
+            Catch ex As Exception
+                ' The client went away, or the connection broke: it ends here.
             Finally
                 If _engine IsNot Nothing Then _engine.Close()
                 _client.Close()

@@ -15,6 +15,9 @@ Public Module Database
     End Function
 
     Public Sub WriteSys(ByVal name As String, ByVal plain As String)
+        ' clsCon leaves its readers of the .sys files to the garbage collector.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         File.WriteAllText(Path.Combine(Application.StartupPath, name), New Rijndael().Encrypt(plain) & vbCrLf)
     End Sub
 
@@ -28,13 +31,17 @@ Public Module Database
             WriteSys("CareWorksFA.sys", ConnectionString("Fa_Ac_main"))
             WriteSys("CareWorksPayroll.sys", ConnectionString("attpaydb"))
             WriteSys("CareWorksLIS.sys", ConnectionString("lis"))
-            clsCon.OpenDatabaseHospital()
-            clsCon.OpenDatabasePharma()
-            clsCon.OpenDatabaseFA()
-            clsCon.OpenDatabasePayroll()
-            clsCon.OpenDatabaseLIS()
-            clsCon.OpenDatabase()
+            Reopen()
         End If
         DBOraFactory.m_bTransactional = ""
+    End Sub
+
+    Public Sub Reopen()
+        clsCon.OpenDatabaseHospital()
+        clsCon.OpenDatabasePharma()
+        clsCon.OpenDatabaseFA()
+        clsCon.OpenDatabasePayroll()
+        clsCon.OpenDatabaseLIS()
+        clsCon.OpenDatabase()
     End Sub
 End Module
