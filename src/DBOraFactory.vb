@@ -200,12 +200,14 @@ Public Class DBOraFactory
                 For Each Param In Request.Parameters
                     If DbType = 1 Then
                         If Param.ParamDirection = ParameterDirection.Output And (Not Param.ParamType = DBRequest.DtType.Cursor) Then
+                            ParamOut = New DBRequest.Parameter
                             ParamOut.ParamName = Param.ParamName
                             ParamOut.ParamValue = Command.Parameters(Param.ParamName).Value
                             requestOut.Parameters.Add(ParamOut, Nothing, Nothing, Nothing)
                         End If
                     ElseIf DbType = 2 Then
                         If Param.ParamDirection = ParameterDirection.Output And (Not Param.ParamType = DBRequest.DtType.Cursor) Then
+                            ParamOut = New DBRequest.Parameter
                             ParamOut.ParamName = Param.ParamName
                             ParamOut.ParamValue = Command.Parameters("@" & Param.ParamName).Value
                             requestOut.Parameters.Add(ParamOut, Nothing, Nothing, Nothing)
@@ -332,11 +334,12 @@ Public Class DBOraFactory
                         ' name and value.
                         ParamOut = New DBRequest.Parameter
                         ParamOut.ParamName = Param.ParamName
-                        ParamOut.ParamValue = Command.Parameters("@" & Param.ParamName).Value
+                        ParamOut.ParamValue = Command.Parameters.Item("@" & Param.ParamName).Value
                         requestOut.Parameters.Add(ParamOut, Nothing, Nothing, Nothing)
                     End If
                 ElseIf DbType = 1 Then
                     If Param.ParamDirection = ParameterDirection.Output And (Not Param.ParamType = DBRequest.DtType.Cursor) Then
+                        ParamOut = New DBRequest.Parameter
                         ParamOut.ParamName = Param.ParamName
                         ParamOut.ParamValue = Command.Parameters(Param.ParamName).Value
                         requestOut.Parameters.Add(ParamOut, Nothing, Nothing, Nothing)
@@ -385,6 +388,7 @@ Public Class DBOraFactory
             End If
             If Request.Transactional = True Then
                 tranORA = cnn.BeginTransaction
+                Command.Transaction = tranORA
             End If
             'Call Execute
             If DbType = 1 Then

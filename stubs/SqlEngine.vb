@@ -36,7 +36,6 @@ Namespace SqlServerStandIn
         End Sub
 
         Public Sub RunBatch(ByVal text As String, ByVal w As TdsWriter)
-            If Environment.GetEnvironmentVariable("TDS_TRACE") <> "" Then Console.Error.WriteLine("BATCH: " & text)
             Try
                 RunStatements(text, New Dictionary(Of String, Object), w, &HFD)
                 w.Done(&HFD, 0, 0, 0)
