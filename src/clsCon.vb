@@ -260,10 +260,19 @@ Public Class clsCon
     End Sub
 
     ''' <summary>
-    ''' Every OpenDatabase function calls this after its connection opens.
+    ''' Every OpenDatabase function calls this after its connection opens. The user and rights kept
+    ''' under "SS-CareWorks" (the keys SetReg writes and SetRights reads under rule 592) come back
+    ''' into the Security globals; with no user kept, they stay as they are.
     ''' </summary>
     Public Shared Sub ReadReg()
-
+        Dim usrId As String = GetSetting("SS-CareWorks", "MAIN", "USERID", "")
+        If usrId = "" Then Exit Sub
+        Gv_Usr_Id = usrId
+        gv_save = GetSetting("SS-CareWorks", usrId, "Save", "")
+        gv_delete = GetSetting("SS-CareWorks", usrId, "Delete", "")
+        gv_print = GetSetting("SS-CareWorks", usrId, "Print", "")
+        gv_shft = Val(GetSetting("SS-CareWorks", "MAIN", "Shift", ""))
+        gv_FinYear = Val(GetSetting("SS-CareWorks", "fa", "yr", ""))
     End Sub
 End Class
 

@@ -5,10 +5,9 @@
 ''' </summary>
 Public Module Child
     Public Sub Main(ByVal args() As String)
-        Dim boxes = Dialogs.Answer(Sub() Scenario(args))
-        For Each b In boxes
-            Console.WriteLine("BOX " & b.Title & ": " & b.Text)
-        Next
+        Dialogs.Echo = True
+        clsCon.OpenDatabase()
+        Dialogs.Answer(Sub() Scenario(args))
     End Sub
 
     Private Sub Scenario(ByVal args() As String)
@@ -19,6 +18,10 @@ Public Module Child
                 Catch ex As Exception
                 End Try
                 Console.WriteLine(TypeName(cnnLIS) & " " & DbType)
+            Case "norights"
+                Security.SetRights("")
+                Security.CheckRights()
+                Console.WriteLine("ALIVE")
         End Select
         Console.Out.Flush()
     End Sub

@@ -5,6 +5,9 @@ Imports System.Reflection
 ''' box's modal loop, records title, text and buttons, and closes it with the next answer.
 ''' </summary>
 Public Module Dialogs
+    ' The child program prints each box as it comes, since its process may end inside the call.
+    Public Echo As Boolean
+
     Public Class Box
         Public Title As String
         Public Text As String
@@ -21,6 +24,7 @@ Public Module Dialogs
                     If f.GetType().Name <> "MessageBoxForm" OrElse Not f.Visible Then Continue For
                     Dim field = Function(n As String) f.GetType().GetField(n, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
                     seen.Add(New Box With {.Title = f.Text, .Text = CStr(field("msgbox_text")), .Buttons = CType(field("msgbox_buttons"), MessageBoxButtons)})
+                    If Echo Then Console.WriteLine("BOX " & f.Text & ": " & seen.Last.Text)
                     f.DialogResult = If(queue.Count > 0, queue.Dequeue(), DialogResult.OK)
                     f.Close()
                 Next
