@@ -332,7 +332,7 @@ Public Module CareWorks2G
         Try
             CopyRt = "Contoso Medisoft Inc"
             CompRate = False
-            If CalDefScheme(iSchemeCd) = True Then : Exit Function
+            If CalDefScheme(iSchemeCd) = True Then : CompRate = True : Exit Function
             End If
 
             If Val(lvArCd) <> 0 Then
@@ -437,7 +437,7 @@ Public Module CareWorks2G
         Try
             CopyRt = "Contoso Medisoft Inc"
             CompRate = False
-            If CalDefScheme(iSchemeCd) = True Then : Exit Function
+            If CalDefScheme(iSchemeCd) = True Then : CompRate = True : Exit Function
             End If
 
             If Val(lvArCd) <> 0 Then
@@ -520,7 +520,7 @@ Public Module CareWorks2G
             End If
             Rs_rulemst.Dispose()
             If lvCompNo = 4 Then
-                CompRate = lvTrnAmount * CompRate / 100
+                CompVal = lvTrnAmount * CompVal / 100
             End If
         Catch ex As System.Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, GV_PRODUCTNAME)
@@ -536,7 +536,7 @@ Public Module CareWorks2G
         Dim iSchemeCd As Short
         Try
             CompRateMst = False
-            If CalDefScheme(iSchemeCd) = True Then : Exit Function
+            If CalDefScheme(iSchemeCd) = True Then : CompRateMst = True : Exit Function
             End If
 
             If Val(lvArCd) <> 0 Then
@@ -584,6 +584,7 @@ Public Module CareWorks2G
             lvCopyRt = "Contoso Medisoft Inc"
             calShare = False
             If CalDefScheme(iSchemeCd) = True Then
+                calShare = True
                 Exit Function
             End If
             If Val(lvArCd) <> 0 Then

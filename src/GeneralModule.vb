@@ -1215,7 +1215,7 @@ ExitGetYMD:
         ds = GetDataset(Mysql, 0)
         If ds.Tables(0).Rows.Count > 0 Then
             For i = 0 To ds.Tables(0).Rows.Count - 1
-
+                Lst.Items.Add(ds.Tables(0).Rows(i).Item("Chrg_dcd"))
             Next
         End If
         ds.Dispose()
@@ -1235,7 +1235,7 @@ ExitGetYMD:
 
         If ds.Tables(0).Rows.Count > 0 Then
             For i = 0 To ds.Tables(0).Rows.Count - 1
-
+                Lst.Items.Add(ds.Tables(0).Rows(i).Item("srv_desc"))
             Next
         End If
         ds.Dispose()
@@ -1293,6 +1293,7 @@ Err_Line:
         If ds.Tables(0).Rows.Count > 0 Then
             For i = 0 To ds.Tables(0).Rows.Count - 1
                 SelectedText = ds.Tables(0).Rows(i).Item("dcd")
+                Lst.Items.Add(SelectedText)
             Next
         End If
     End Sub
