@@ -923,10 +923,10 @@ ExitGetYMD:
                 strCutOffDt = CStr(ds.Tables(0).Rows(i).Item("data1"))
                 If PoDateCheck = False Then
                     CutOffDateCheck = "select distinct rcpdetailporef from pharma..rcpt_main a, pharma..rcpt_detail b " & _
-                    " where a.rcpmaingen=b.rcpdetailimcode and rcpmaindt > '" & Format(strCutOffDt, "yyyy-mm-dd") & "' "
+                    " where a.rcpmaingen=b.rcpdetailimcode and rcpmaindt > '" & Format(CDate(strCutOffDt), "yyyy-MM-dd") & "' "
                 ElseIf PoDateCheck = True Then
                     CutOffDateCheck = "select distinct pomainidn from pharma..Po_Header a " & _
-                    " where a.pomaindate > '" & Format(strCutOffDt, "yyyy-mm-dd") & "'"
+                    " where a.pomaindate > '" & Format(CDate(strCutOffDt), "yyyy-MM-dd") & "'"
                 End If
             Next
         Else

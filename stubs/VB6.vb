@@ -3,14 +3,14 @@
 Imports System.Text
 
 Namespace Microsoft.VisualBasic.Compatibility
-    Public Module VB6
+    Public NotInheritable Class VB6
 
         ''' <summary>
         ''' VB6 formatting: text that reads as a number or a date is formatted as one, and in a
         ''' date format "m"/"mm" is the month unless it follows an hour or precedes seconds,
         ''' "hh" is 24-hour unless the format holds AM/PM.
         ''' </summary>
-        Public Function Format(ByVal Expression As Object, Optional ByVal Style As String = "") As String
+        Public Shared Function Format(ByVal Expression As Object, Optional ByVal Style As String = "") As String
             If TypeOf Expression Is String Then
                 If IsNumeric(Expression) Then
                     Expression = CDbl(Expression)
@@ -22,7 +22,7 @@ Namespace Microsoft.VisualBasic.Compatibility
             Return Strings.Format(Expression, Style)
         End Function
 
-        Private Function DateStyle(ByVal Style As String) As String
+        Private Shared Function DateStyle(ByVal Style As String) As String
             Dim twelveHour As Boolean = Style.ToUpper.Contains("AM/PM")
             Dim result As New StringBuilder
             Dim lastPart As Char = " "c
@@ -64,7 +64,7 @@ Namespace Microsoft.VisualBasic.Compatibility
             Return result.ToString
         End Function
 
-        Private Function NextPart(ByVal Style As String, ByVal start As Integer) As Char
+        Private Shared Function NextPart(ByVal Style As String, ByVal start As Integer) As Char
             For j As Integer = start To Style.Length - 1
                 If Char.IsLetter(Style(j)) Then Return Char.ToLower(Style(j))
             Next
@@ -74,8 +74,8 @@ Namespace Microsoft.VisualBasic.Compatibility
         ''' <summary>
         ''' The active control of the active form.
         ''' </summary>
-        Public Function GetActiveControl() As Control
+        Public Shared Function GetActiveControl() As Control
             Return Form.ActiveForm.ActiveControl
         End Function
-    End Module
+    End Class
 End Namespace

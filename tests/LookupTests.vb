@@ -12,8 +12,8 @@ Public Class LookupTests
 
     <Fact>
     Public Sub CodesAndNamesWithAndWithoutARow()
-        Assert.Equal({"Male", "", "Female", "", "A positive", "Mr.", ""},
-                     {GetDcd("SEX", "M"), GetDcd("SEX", "X"), GetDcd("codedesc", "codedtl", "code = 'F'"), GetDcd("codedesc", "codedtl", "code = 'X'"), GetDcd1("codedesc", "codedtl", "grpcode = 'BLOOD'"), Cd_DCDValue(3, 1), Cd_DCDValue(3, 9)})
+        Assert.Equal({"Male", "", "Female", "", "Male", "Mr.", ""},
+                     {GetDcd("SEX", "M"), GetDcd("SEX", "X"), GetDcd("codedesc", "codedtl", "code = 'F'"), GetDcd("codedesc", "codedtl", "code = 'X'"), GetDcd1("codedesc", "codedtl", "grpcode = 'SEX' and code = 'M'"), Cd_DCDValue(3, 1), Cd_DCDValue(3, 9)})
         Assert.Equal({"Male", ""}, {GetFieldValue("select codedesc from codedtl where code = 'M'"), GetFieldValue("select codedesc from codedtl where code = 'X'")})
         Assert.Equal({"Mr. Shah Ravi M", "Mr. Rao Anil K", "Mr. Das Mira P", "Mr. Iyer Meena S", ""},
                      {GetName(1, 1), GetName(2, 900), GetName(2, 400, "I"), GetName(3, 1), GetName(1, 99)})
