@@ -248,13 +248,13 @@ Public Module GeneralModule
         Return mdyResult
     End Function
     Public Function cheDate(ByRef txtDate As Object) As Boolean
-        If Trim(txtDate) <> "" Then
-            If Not (IsDate(txtDate)) Then
+        If Trim(txtDate.Text) <> "" Then
+            If Not (IsDate(txtDate.Text)) Then
                 MsgBox("Invalid date", 64, GV_PRODUCTNAME)
                 txtDate.Text = ""
-                txtDate.SetFocus()
+                txtDate.Focus()
             Else
-                txtDate.Text = VB6.Format(txtDate, "dd/MM/yyyy")
+                txtDate.Text = VB6.Format(txtDate.Text, "dd/MM/yyyy")
             End If
         End If
     End Function
@@ -263,8 +263,9 @@ Public Module GeneralModule
         Dim intYV, intMV, intDV As Integer
         Dim dt As Date
 
-        dt1 = Format(dt1, "dd/mm/yyyy")
-        dt = Format(GetDate(), "dd/mm/yyyy")
+        ' dt is the date given, dt1 the server's date.
+        dt = dt1
+        dt1 = GetDate()
         intYV = Int(DateDiff("m", dt, dt1) / 12)
         intMV = (DateDiff("m", dt, dt1)) Mod 12
 
@@ -274,7 +275,7 @@ Public Module GeneralModule
                 If DateAndTime.Day(dt) > DateAndTime.Day(dt1) Then
                     intDV = 31 - DateAndTime.Day(dt) + DateAndTime.Day(dt1)
                 Else
-                    intDV = DateAndTime.Day(dt) - DateAndTime.Day(dt1)
+                    intDV = DateAndTime.Day(dt1) - DateAndTime.Day(dt)
                 End If
 
             Case 2
@@ -282,13 +283,13 @@ Public Module GeneralModule
                     If DateAndTime.Day(dt) > DateAndTime.Day(dt1) Then
                         intDV = 29 - DateAndTime.Day(dt) + DateAndTime.Day(dt1)
                     Else
-                        intDV = DateAndTime.Day(dt) - DateAndTime.Day(dt1)
+                        intDV = DateAndTime.Day(dt1) - DateAndTime.Day(dt)
                     End If
                 Else
                     If DateAndTime.Day(dt) > DateAndTime.Day(dt1) Then
                         intDV = 28 - DateAndTime.Day(dt) + DateAndTime.Day(dt1)
                     Else
-                        intDV = DateAndTime.Day(dt) - DateAndTime.Day(dt1)
+                        intDV = DateAndTime.Day(dt1) - DateAndTime.Day(dt)
                     End If
 
                 End If
@@ -296,7 +297,7 @@ Public Module GeneralModule
                 If DateAndTime.Day(dt) > DateAndTime.Day(dt1) Then
                     intDV = 30 - DateAndTime.Day(dt) + DateAndTime.Day(dt1)
                 Else
-                    intDV = DateAndTime.Day(dt) - DateAndTime.Day(dt1)
+                    intDV = DateAndTime.Day(dt1) - DateAndTime.Day(dt)
                 End If
 
         End Select
@@ -306,7 +307,13 @@ Public Module GeneralModule
         Else
             intMV = intMV
         End If
-
+        txty.Text = CStr(intYV)
+        txtM.Text = CStr(intMV)
+        txtD.Text = CStr(intDV)
+        txty.ReadOnly = True
+        txtM.ReadOnly = True
+        txtD.ReadOnly = True
+        Return dt
     End Function
     Public Function GetYMD(ByVal strDt As String, ByRef txty As TextBox, ByRef txtM As TextBox, ByRef txtD As TextBox) As Date
         Dim d1 As Date
@@ -923,10 +930,10 @@ ExitGetYMD:
                 strCutOffDt = CStr(ds.Tables(0).Rows(i).Item("data1"))
                 If PoDateCheck = False Then
                     CutOffDateCheck = "select distinct rcpdetailporef from pharma..rcpt_main a, pharma..rcpt_detail b " & _
-                    " where a.rcpmaingen=b.rcpdetailimcode and rcpmaindt > '" & Format(CDate(strCutOffDt), "yyyy-MM-dd") & "' "
+                    " where a.rcpmaingen=b.rcpdetailimcode and rcpmaindt > '" & VB6.Format(strCutOffDt, "yyyy-mm-dd") & "' "
                 ElseIf PoDateCheck = True Then
                     CutOffDateCheck = "select distinct pomainidn from pharma..Po_Header a " & _
-                    " where a.pomaindate > '" & Format(CDate(strCutOffDt), "yyyy-MM-dd") & "'"
+                    " where a.pomaindate > '" & VB6.Format(strCutOffDt, "yyyy-mm-dd") & "'"
                 End If
             Next
         Else

@@ -149,11 +149,11 @@ Public Module modCommonFunction
         SetControlsProperties(frm)
     End Sub
     Public Function TimeDisplay(ByVal lvTime As String) As String
-        TimeDisplay = Format(lvTime, "hh:mm:ss")
+        TimeDisplay = VB6.Format(lvTime, "hh:mm:ss")
     End Function
 
     Public Function TimeSave(ByVal lvTime As String) As String
-        TimeSave = Format(lvTime, "hh:mm:ss AM/PM")
+        TimeSave = VB6.Format(lvTime, "hh:mm:ss AM/PM")
     End Function
 
 
@@ -161,7 +161,7 @@ Public Module modCommonFunction
         DateDisplay = VB6.Format(lvDate, "dd/mm/yyyy")
     End Function
     Public Function DateSave(ByVal lvDate As String) As String
-        DateSave = Format(lvDate, "dd-mmm-yyyy")
+        DateSave = VB6.Format(lvDate, "dd-mmm-yyyy")
     End Function
 
 
@@ -244,7 +244,7 @@ Public Module modCommonFunction
     ''' delimiter in "Take two t" is the space at 9, so strDoc becomes "Take two " and strDoc1
     ''' becomes "tablets daily".
     ''' </summary>
-    Public Sub FindDelimiter(ByVal strDoc As String, ByVal strDoc1 As String, ByVal LineLength As Integer)
+    Public Sub FindDelimiter(ByRef strDoc As String, ByRef strDoc1 As String, ByVal LineLength As Integer)
         '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
         'This Function takes Declarations that is a Document(Here a message), Delimiter (Here:;- )and line
         'Length which should be return by This function in variable(strDoc1) , as argument such that the
