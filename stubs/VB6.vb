@@ -72,10 +72,13 @@ Namespace Microsoft.VisualBasic.Compatibility
         End Function
 
         ''' <summary>
-        ''' The active control of the active form.
+        ''' The active control of the active form: the form holding the focus when no window
+        ''' manager has made one active.
         ''' </summary>
         Public Shared Function GetActiveControl() As Control
-            Return Form.ActiveForm.ActiveControl
+            Dim active As Form = Form.ActiveForm
+            If active Is Nothing Then active = Application.OpenForms.Cast(Of Form)().First(Function(f) f.ContainsFocus)
+            Return active.ActiveControl
         End Function
     End Class
 End Namespace
