@@ -28,12 +28,12 @@ Public Class SpreadGrid
     Public Property OperationMode As Integer
     Public Property EditModePermanent As Boolean
     Public Property EditEnterAction As Integer
-    Public Property EditMode As Boolean
+    Public Shadows Property EditMode As Boolean
     Public Property LockBackColor As Integer
     Public Property AllowUserFormulas As Boolean
     Public Property RefStyle As Integer
     Public Property CellBorderType As Integer
-    Public Property CellBorderStyle As Integer
+    Public Shadows Property CellBorderStyle As Integer
     Public Property CellBorderColor As Integer
     Private _foreColor, _backColor As Integer
 

@@ -40,8 +40,7 @@ Namespace SqlServerStandIn
                 RunStatements(text, New Dictionary(Of String, Object), w, &HFD)
                 w.Done(&HFD, 0, 0, 0)
             Catch ex As Exception
-                w.ErrorToken(50000, 16, ex.Message)
-                w.Done(&HFD, 2, 0, 0)
+                Fail(w, ex, &HFD)
             End Try
         End Sub
 
@@ -82,8 +81,7 @@ Namespace SqlServerStandIn
                 Next
                 w.Done(&HFE, 0, 0, 0)
             Catch ex As Exception
-                w.ErrorToken(50000, 16, ex.Message)
-                w.Done(&HFE, 2, 0, 0)
+                Fail(w, ex, &HFE)
             End Try
         End Sub
 
@@ -103,6 +101,12 @@ Namespace SqlServerStandIn
                     w.U8(&HE3) : w.U16(11) : w.U8(If(request = 7, 9, 10)) : w.U8(0) : w.U8(8) : w.Bytes(descriptor)
             End Select
             w.Done(&HFD, 0, 0, 0)
+        End Sub
+
+        ' A failed request: the error, then its DONE with the error bit.
+        Private Shared Sub Fail(ByVal w As TdsWriter, ByVal ex As Exception, ByVal doneToken As Integer)
+            w.ErrorToken(50000, 16, ex.Message)
+            w.Done(doneToken, 2, 0, 0)
         End Sub
 
         Private Sub Execute(ByVal sql As String)

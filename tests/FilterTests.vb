@@ -1,3 +1,5 @@
+Imports V = CommonModule.TextBoxDataValidator.ValidationTypes
+
 Public Class FilterTests
     Private Shared Function Refused(ByVal type As TextBoxDataValidator.ValidationTypes, ByVal text As String, ByVal key As Char) As Boolean
         Dim box As New TextBox With {.Text = text}
@@ -19,7 +21,6 @@ Public Class FilterTests
 
     <Fact>
     Public Sub EachValidationTypeAcceptsAndRefusesItsKeys()
-        Dim V = ValidationTypes.None
         Dim cases As String() = {K(V.None, "", "a"c), K(V.Alphabetical, "", "a"c), K(V.Alphabetical, "", "1"c), K(V.Alphanumeric, "", "1"c), K(V.Alphanumeric, "", "-"c),
                                  K(V.Numeric, "", "5"c), K(V.Numeric, "", "a"c), K(V.Numeric, "", " "c), K(V.NumericDecimal, "1", "."c), K(V.NumericDecimal, "1.5", "."c),
                                  K(V.NumericDecimal, "", "x"c), K(V.NumericDecimalWithMinusSign, "1", "-"c), K(V.NumericDecimalWithMinusSign, "-1", "-"c),

@@ -8,12 +8,10 @@ Public Class SecurityTests
 
     Private Shared Sub ForgetRegistry(ByVal ParamArray sections() As String)
         For Each section As String In sections
-            If GetSetting("SS-CareWorks", section, "save", Nothing) IsNot Nothing OrElse section = "MAIN" OrElse section = "fa" Then
-                Try
-                    DeleteSetting("SS-CareWorks", section)
-                Catch ex As ArgumentException
-                End Try
-            End If
+            Try
+                DeleteSetting("SS-CareWorks", section)
+            Catch ex As ArgumentException
+            End Try
         Next
     End Sub
 
