@@ -57,13 +57,37 @@ Public Class FilterTests
 
     <Fact>
     Public Sub EnterMovesOnToTheNextControl()
+        ' SendKeys reaches the focused control of the active window, which the window manager makes active.
+        Using frm As New Form, first As New TextBox, second As New TextBox With {.Top = 30}
+            frm.Controls.AddRange({first, second})
+            Dim seen As New List(Of String)
+            Dim ticks As Integer = 0
+            Dim timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick,
+                Sub()
+                    ticks += 1
+                    If Form.ActiveForm IsNot frm AndAlso ticks < 50 Then Return
+                    Select Case seen.Count
+                        Case 0
+                            first.Focus()
+                            Dim enter As New KeyPressEventArgs(ChrW(13))
+                            ValidateTextBox(V.Numeric, first, enter, True)
+                            seen.Add("Enter handled " & enter.Handled)
+                        Case 1
+                            seen.Add("second " & second.Focused)
+                            frm.Close()
+                    End Select
+                End Sub
+            timer.Start()
+            frm.ShowDialog()
+            timer.Dispose()
+            Assert.Equal({"Enter handled False", "second True"}, seen.ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FocusGoesToTheFirstEnabledControl()
         OnShownForm(Sub(frm, first, second)
-                        Assert.True(first.Focused)
-                        ' Enter is left to the box and a TAB sent: Mono's SendKeys does not deliver it under Xvfb.
-                        Dim enter As New KeyPressEventArgs(ChrW(13))
-                        ValidateTextBox(ValidationTypes.Numeric, first, enter, True)
-                        Assert.False(enter.Handled)
-                        GenKeypressEvent(13)
                         setyourfocus(first, 13, second)
                         Assert.True(first.Focused)
                         first.Enabled = False
