@@ -6,7 +6,7 @@ Imports Mono.Data.Sqlite
 Namespace SqlServerStandIn
     Friend Class StoredProcedure
         Public Body As String
-        Public ReadOnly Parameters As New List(Of String())  ' name, type, default ("" for none), "OUT" or ""
+        Public ReadOnly Parameters As New List(Of String())  ' name and default ("" for none)
     End Class
 
     Friend Class SqlEngine
@@ -126,7 +126,7 @@ Namespace SqlServerStandIn
         Private Function RunProcedure(ByVal proc As StoredProcedure, ByVal given As Dictionary(Of String, Object), ByVal w As TdsWriter, ByVal doneToken As Integer) As Dictionary(Of String, Object)
             Dim vars As New Dictionary(Of String, Object)
             For Each p As String() In proc.Parameters
-                vars(p(0)) = If(given.ContainsKey(p(0)), given(p(0)), If(p(2) = "", DBNull.Value, Literal(p(2), vars)))
+                vars(p(0)) = If(given.ContainsKey(p(0)), given(p(0)), If(p(1) = "", DBNull.Value, Literal(p(1), vars)))
             Next
             RunStatements(proc.Body, vars, w, doneToken)
             Return vars
@@ -137,8 +137,8 @@ Namespace SqlServerStandIn
             If create.Success Then
                 Dim proc As New StoredProcedure With {.Body = create.Groups(3).Value & create.Groups(4).Value}
                 For Each part As String In SplitTop(create.Groups(2).Value, ","c)
-                    Dim p As Match = Regex.Match(part, "^\s*(@\w+)\s+([\w]+(?:\s*\([^)]*\))?)\s*(?:=\s*(.*?))?\s*(OUT|OUTPUT)?\s*$", RegexOptions.IgnoreCase)
-                    If p.Success Then proc.Parameters.Add({p.Groups(1).Value.ToLower(), p.Groups(2).Value, p.Groups(3).Value, p.Groups(4).Value.ToUpper()})
+                    Dim p As Match = Regex.Match(part, "^\s*(@\w+)\s+\w+(?:\s*\([^)]*\))?\s*(?:=\s*(.*?))?\s*(?:OUT|OUTPUT)?\s*$", RegexOptions.IgnoreCase)
+                    If p.Success Then proc.Parameters.Add({p.Groups(1).Value.ToLower(), p.Groups(2).Value})
                 Next
                 Dim name As String = Regex.Replace(create.Groups(1).Value, "[\[\]]", "")
                 _server.Procedures(name.Substring(name.LastIndexOf("."c) + 1)) = proc
