@@ -116,9 +116,14 @@ Namespace SqlServerStandIn
             End Using
         End Sub
 
-        Private Function FindProcedure(ByVal name As String) As StoredProcedure
+        ' A procedure's own name, without brackets and without its catalog and schema.
+        Private Shared Function ProcedureName(ByVal name As String) As String
             name = Regex.Replace(name, "[\[\]]", "")
-            name = name.Substring(name.LastIndexOf("."c) + 1)
+            Return name.Substring(name.LastIndexOf("."c) + 1)
+        End Function
+
+        Private Function FindProcedure(ByVal name As String) As StoredProcedure
+            name = ProcedureName(name)
             If Not _server.Procedures.ContainsKey(name) Then Throw New Exception("Could not find stored procedure '" & name & "'.")
             Return _server.Procedures(name)
         End Function
@@ -140,8 +145,7 @@ Namespace SqlServerStandIn
                     Dim p As Match = Regex.Match(part, "^\s*(@\w+)\s+\w+(?:\s*\([^)]*\))?\s*(?:=\s*(.*?))?\s*(?:OUT|OUTPUT)?\s*$", RegexOptions.IgnoreCase)
                     If p.Success Then proc.Parameters.Add({p.Groups(1).Value.ToLower(), p.Groups(2).Value})
                 Next
-                Dim name As String = Regex.Replace(create.Groups(1).Value, "[\[\]]", "")
-                _server.Procedures(name.Substring(name.LastIndexOf("."c) + 1)) = proc
+                _server.Procedures(ProcedureName(create.Groups(1).Value)) = proc
                 Return
             End If
             ' SqlClient appends its SET options to the statement without a semicolon.
