@@ -99,7 +99,7 @@ Public Class DBOraFactory
             ExecuteDataReader = OraDataReader
         Catch ex As System.Exception
             'Clean up an close
-            tranORA.Rollback()
+            If Request.Transactional = True Then tranORA.Rollback()
             ' Callers get a plain System.Exception carrying only the message. The provider
             ' exception type and stack trace are not passed on.
             Throw (New System.Exception(ex.Message))
@@ -152,11 +152,13 @@ Public Class DBOraFactory
             If Request.Parameters.Count > 0 Then
                 For Each Param In Request.Parameters
                     ' Output parameters are declared by type and size because no value is sent.
-                    ' This applies only on Oracle, where cursor outputs supply the result sets
-                    ' that Fill reads.
+                    ' On Oracle, cursor outputs supply the result sets that Fill reads.
                     If Param.ParamDirection = ParameterDirection.Output Then
                         If DbType = 1 Then
                             parameter = Command.Parameters.Add(Param.ParamName, Param.ParamType, Param.ParamSize)
+                            parameter.Direction = ParameterDirection.Output
+                        ElseIf DbType = 2 Then
+                            parameter = Command.Parameters.Add("@" & Param.ParamName, Param.ParamType, Param.ParamSize)
                             parameter.Direction = ParameterDirection.Output
                         End If
                     Else
@@ -209,7 +211,7 @@ Public Class DBOraFactory
                         If Param.ParamDirection = ParameterDirection.Output And (Not Param.ParamType = DBRequest.DtType.Cursor) Then
                             ParamOut = New DBRequest.Parameter
                             ParamOut.ParamName = Param.ParamName
-                            ParamOut.ParamValue = Command.Parameters("@" & Param.ParamName).Value
+                            ParamOut.ParamValue = Command.Parameters.Item("@" & Param.ParamName).Value
                             requestOut.Parameters.Add(ParamOut, Nothing, Nothing, Nothing)
                         End If
                     End If
@@ -400,26 +402,23 @@ Public Class DBOraFactory
                 Objreader.Read()
                 OraScalar.ReturnedScalar = Objreader.GetValue(0)
             End If
-            ' The Finally block still runs before this value is returned.
+            If Request.Transactional = True Then tranORA.Commit()
             Return OraScalar
         Catch ex As OracleClient.OracleException
             Debug.WriteLine(ex.Message)
             Request.Exception = ex
             'Clean up an close
-            tranORA.Rollback()
+            If Request.Transactional = True Then tranORA.Rollback()
         Catch ex1 As SqlClient.SqlException
             Debug.WriteLine(ex1.Message)
             Request.Exception = ex1
             'Clean up an close
-            tranORA.Rollback()
+            If Request.Transactional = True Then tranORA.Rollback()
         Catch ex2 As Exception
             Debug.WriteLine(ex2.Message)
             Request.Exception = ex2
             'Clean up an close
-            tranORA.Rollback()
-        Finally
-            ' Commits whenever Request.Transactional is True, whether or not a Catch ran.
-            If Request.Transactional = True Then tranORA.Commit()
+            If Request.Transactional = True Then tranORA.Rollback()
         End Try
     End Function
     Public Overrides Sub RollBackExecution()

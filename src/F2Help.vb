@@ -244,9 +244,9 @@ Public Module F2Help
   End Sub
 
   Public Sub CommandExecute(ByVal sql As String, ByVal typ As String)
+    Dim db As New DBOraFactory
     Try
       Dim req As New DBRequest
-      Dim db As New DBOraFactory
       db = New DBOraFactory
       db.BeginExecution("Y", Databases.Hospital)
       With req
@@ -262,6 +262,7 @@ Public Module F2Help
       db.ExecuteNonQuery(req, Databases.Hospital)
       db.CommitExecution()
     Catch ex As Exception
+      db.RollBackExecution()
       MsgBox(ex.Message, MsgBoxStyle.Information, GV_PRODUCTNAME)
     End Try
   End Sub
@@ -287,6 +288,7 @@ Public Module F2Help
     ElseIf DbName = Databases.Fa_Ac_Main Then
       FileSys = New StreamReader(DbPath & "\CareWorksFA.sys")
     ElseIf DbName = Databases.Attpaydb Then
+      FileSys = New StreamReader(DbPath & "\CareWorksPayroll.sys")
     ElseIf DbName = Databases.LIS Then
       FileSys = New StreamReader(DbPath & "\CareWorksLIS.sys")
     End If
@@ -339,6 +341,7 @@ Public Module F2Help
     ElseIf DbName = Databases.Fa_Ac_Main Then
       FileSys = New StreamReader(DbPath & "\CareWorksFA.sys")
     ElseIf DbName = Databases.Attpaydb Then
+      FileSys = New StreamReader(DbPath & "\CareWorksPayroll.sys")
     ElseIf DbName = Databases.LIS Then
       FileSys = New StreamReader(DbPath & "\CareWorksLIS.sys")
     End If

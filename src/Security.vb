@@ -53,7 +53,7 @@ Public Module Security
             Case Else
                 strSave = gv_save
                 strDelete = gv_delete
-                strPrint = CStr(gv_shft)
+                strPrint = gv_print
         End Select
 
     End Sub
@@ -158,7 +158,7 @@ Public Module Security
         Mysql = " Select b.Save ,b.Delete , b.Print  " & _
                 " from module a , s_userdet b " & _
                 " Where a.modcd = b.modcd And a.submodcd = b.submodcd " & _
-                " and NetId = " & iMod
+                " and NetId = " & iMod & " and UserID = '" & Replace(Gv_Usr_Id, "'", "''") & "'"
 
 
         Dim dsSec As New DataSet

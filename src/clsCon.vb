@@ -22,12 +22,12 @@ Public Class clsCon
         ' stored. For example, a CnnTimeOut of 30 gives "Connection Timeout=30;".
         str1 = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
         strPath = Application.StartupPath
-        Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorks.sys")
-        ' Only the first line is read, so the file must hold the whole Base64 ciphertext on one
-        ' line.
-        Dim encoded As String = objread.ReadLine()
         Dim objFile As FileInfo = New System.IO.FileInfo(strPath & "\" & "CareWorks.sys")
         If objFile.Exists Then
+            Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorks.sys")
+            ' Only the first line is read, so the file must hold the whole Base64 ciphertext on one
+            ' line.
+            Dim encoded As String = objread.ReadLine()
             ' consql is shared, and every OpenDatabase call overwrites it. CrystalConnect
             ' therefore returns the string of the module opened most recently.
             consql = objmyAES.Decrypt(encoded)
@@ -79,10 +79,10 @@ Public Class clsCon
         Dim strPath As String
         str1 = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
         strPath = Application.StartupPath
-        Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksHospital.sys")
-        encoded = objread.ReadLine()
         Dim objFile As FileInfo = New System.IO.FileInfo(strPath & "\" & "CareWorksHospital.sys")
         If objFile.Exists Then
+            Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksHospital.sys")
+            encoded = objread.ReadLine()
             consql = objmyAES.Decrypt(encoded)
         Else
             MsgBox("CareWorksHospital.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
@@ -113,10 +113,10 @@ Public Class clsCon
         Dim strPath As String
         str1 = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
         strPath = Application.StartupPath
-        Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksPharma.sys")
-        encoded = objread.ReadLine()
         Dim objFile As FileInfo = New System.IO.FileInfo(strPath & "\" & "CareWorksPharma.sys")
         If objFile.Exists Then
+            Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksPharma.sys")
+            encoded = objread.ReadLine()
             consql = objmyAES.Decrypt(encoded)
         Else
             MsgBox("CareWorksPharma.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
@@ -147,10 +147,10 @@ Public Class clsCon
         Dim strPath As String
         str1 = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
         strPath = Application.StartupPath
-        Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksFA.sys")
-        encoded = objread.ReadLine()
         Dim objFile As FileInfo = New System.IO.FileInfo(strPath & "\" & "CareWorksFA.sys")
         If objFile.Exists Then
+            Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksFA.sys")
+            encoded = objread.ReadLine()
             consql = objmyAES.Decrypt(encoded)
         Else
             MsgBox("CareWorksFA.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
@@ -180,10 +180,10 @@ Public Class clsCon
         Dim strPath As String
         str1 = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
         strPath = Application.StartupPath
-        Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksPayroll.sys")
-        encoded = objread.ReadLine()
         Dim objFile As FileInfo = New System.IO.FileInfo(strPath & "\" & "CareWorksPayroll.sys")
         If objFile.Exists Then
+            Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksPayroll.sys")
+            encoded = objread.ReadLine()
             consql = objmyAES.Decrypt(encoded)
         Else
             MsgBox("CareWorksPayroll.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
@@ -213,10 +213,10 @@ Public Class clsCon
         Dim strPath As String
         strPath = Application.StartupPath
         str1 = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
-        Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksLIS.sys")
-        encoded = objread.ReadLine()
         Dim objFile As FileInfo = New System.IO.FileInfo(strPath & "\" & "CareWorksLIS.sys")
         If objFile.Exists Then
+            Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksLIS.sys")
+            encoded = objread.ReadLine()
             consql = objmyAES.Decrypt(encoded)
         Else
             MsgBox("CareWorksLIS.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)

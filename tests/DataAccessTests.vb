@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Data.SqlClient
 
 Public Class DataAccessTests
@@ -26,6 +27,19 @@ Public Class DataAccessTests
         Finally
             Database.WriteSys("CareWorksLIS.sys", Database.ConnectionString("lis"))
             clsCon.OpenDatabaseLIS()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MissingSysFileShowsItsBox()
+        Dim sys As String = Path.Combine(Application.StartupPath, "CareWorksFA.sys")
+        File.Move(sys, sys & ".away")
+        Try
+            Dim boxes = Dialogs.Answer(Sub() clsCon.OpenDatabaseFA())
+            Assert.Equal("CareWorksFA.sys is not present in the application server", boxes.Single().Text)
+        Finally
+            File.Move(sys & ".away", sys)
+            clsCon.OpenDatabaseFA()
         End Try
     End Sub
 

@@ -41,6 +41,13 @@ Public Class FactoryTests
         Assert.Equal(2.0, CDbl(req.Parameters(1).ParamValue))
         Assert.Equal("first", req.Parameters(2).ParamName)
         Assert.Equal("same", req.Parameters(2).ParamValue)
+        req = Request("PKGTEST.SETDESC", CommandType.StoredProcedure)
+        AddParameter(req, "grp", "PKG")
+        AddParameter(req, "desc", "other")
+        AddParameter(req, "count", Nothing, DBRequest.DtType.Number)
+        AddParameter(req, "first", Nothing, DBRequest.DtType.Varchar, 100)
+        factory.ExecuteDataSet(req)
+        Assert.Equal("count 2 first other", req.Parameters(1).ParamName & " " & req.Parameters(1).ParamValue & " " & req.Parameters(2).ParamName & " " & req.Parameters(2).ParamValue)
     End Sub
 
     <Fact>
@@ -62,6 +69,24 @@ Public Class FactoryTests
         Assert.True(reader.ReturnedDataReader.Read())
         Assert.Equal("Female", reader.ReturnedDataReader(0))
         reader.ReturnedDataReader.Close()
+    End Sub
+
+    <Fact>
+    Public Sub FailedRequestsLeaveNoTransactionBehind()
+        Dim factory As New DBOraFactory
+        Dim missing As DBRequest = Request("select codedesc from codedtl where code = 'none'")
+        Assert.Null(factory.ExecuteScalar(missing))
+        Assert.NotNull(missing.Exception)
+        missing = Request("select codedesc from codedtl where code = 'none'")
+        missing.Transactional = True
+        Assert.Null(factory.ExecuteScalar(missing))
+        Assert.NotNull(missing.Exception)
+        Dim ex = Assert.Throws(Of Exception)(Function() factory.ExecuteDataReader(Request("select nosuchcolumn from codedtl")))
+        Assert.Contains("nosuchcolumn", ex.Message)
+        Dim boxes = Dialogs.Answer(Sub() F2Help.CommandExecute("insert into nosuchtable values (1)", "txt"))
+        Assert.Contains("nosuchtable", boxes.Single().Text)
+        Assert.Empty(Dialogs.Answer(Sub() F2Help.CommandExecute("insert into cd_dcd values (82, 1, 'kept')", "txt")))
+        Assert.Equal("kept", GetDcd("dcd", "cd_dcd", "typ = 82"))
     End Sub
 
     <Fact>

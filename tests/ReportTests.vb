@@ -35,6 +35,17 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub PayrollReportsLogOnFromThePayrollSysFile()
+        Dim server As String = Database.ConnectionString("x").Split(";"c)(0).Split("="c)(1)
+        Dim r As ReportDocument = Report("attpaydb")
+        SetCrystalConnection(r, Databases.Attpaydb)
+        Assert.Equal(server & "|attpaydb|cwuser|cw pass", LogOn(r.Database.Tables(0)))
+        r = Report("attpaydb")
+        SetCrystalConnectionWithLocation(r, Databases.Attpaydb)
+        Assert.Equal(server & "|attpaydb|cwuser|cw pass", LogOn(r.Database.Tables(0)))
+    End Sub
+
+    <Fact>
     Public Sub NetIDParametersGiveFormulaValuesAndCopies()
         F2Help.ExecuteQuery("insert into NetIDParam (NetID, ParamID, ParamType, ParamName, ParamDescription, ParamValue1, ParamValue2, ForUserID, modcd, submodcd, Isactive, crtdttm, crtusrid, updtdttm, updtusrid, verno) values " &
                             "(501, 1, 'FormulaField', 'HospName', 'Hospital', 'City Hospital', '', 'all', 5, 2, 1, '2026-01-01 00:00:00', 'admin', '2026-02-01 00:00:00', 'admin', 3), " &

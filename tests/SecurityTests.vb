@@ -23,7 +23,7 @@ Public Class SecurityTests
         Security.SetRights("clerk|7")
         Assert.Equal("clerk 7 2 True", Gv_Usr_Id & " " & gv_modcd & " " & gv_submodcd & " " & gv_save)
         Security.CheckRights()
-        Assert.Equal("True False 1", strSave & " " & strDelete & " " & strPrint)
+        Assert.Equal("True False True", strSave & " " & strDelete & " " & strPrint)
     End Sub
 
     <Fact>

@@ -22,6 +22,7 @@ INSERT INTO netid (srno, path, tablename) VALUES (502, 'set by the test', 'launc
 INSERT INTO netid (srno, path, tablename) VALUES (6001, 'set by the test', 'hotkey.sh');
 INSERT INTO s_userdet VALUES ('nurse1', 5, 2, 1, 1, 0, 1);
 INSERT INTO s_userdet VALUES ('nurse1', 5, 3, 0, 0, 0, 0);
+INSERT INTO s_userdet VALUES ('ravi', 5, 2, 1, 0, 1, 0);
 INSERT INTO str_mst VALUES (3, 'Main Store', 1, 1);
 INSERT INTO str_mst VALUES (4, 'Ward Store', 1, 2);
 INSERT INTO pharmasecurity VALUES ('nurse1', 3);
