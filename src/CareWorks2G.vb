@@ -235,7 +235,7 @@ Public Module CareWorks2G
                         If Len(Trim(clsgen1.Tables(0).Rows(i).Item("adm_dt"))) = 0 Then
                             MsgBox("The Admission Date Is Empty..Please Check In The Database", MsgBoxStyle.Information, GV_PRODUCTNAME)
                             clsgen1.Dispose()
-                            Exit Function
+                            Return True
                         End If
                         adm_dt = CDate(clsgen1.Tables(0).Rows(i).Item("adm_dt"))
                         str = "select data1 from rulemst where ruleId=224"
@@ -245,7 +245,7 @@ Public Module CareWorks2G
                         Else
                             Rs_rulemst.Dispose()
                             MsgBox("Please Enter The Cut Off Date In The Rule Master", MsgBoxStyle.Information, GV_PRODUCTNAME)
-                            Exit Function
+                            Return True
                         End If
 
                         str = ""
@@ -365,7 +365,7 @@ Public Module CareWorks2G
                         If Len(Trim(clsgen1.Tables(0).Rows(i).Item("adm_dt"))) = 0 Then
                             clsgen1.Dispose()
                             MsgBox("The Admission Date Is Empty..Please Check In The Database", MsgBoxStyle.Information, GV_PRODUCTNAME)
-                            Exit Function
+                            Return True
                         End If
                         adm_dt = CDate(clsgen1.Tables(0).Rows(i).Item("adm_dt"))
                         strsql = "select data1 from rulemst where ruleId=224"
@@ -375,7 +375,7 @@ Public Module CareWorks2G
                         Else
                             Rs_rulemst.Dispose()
                             MsgBox("Please Enter The Cut Off Date In The Rule Master", MsgBoxStyle.Information, GV_PRODUCTNAME)
-                            Exit Function
+                            Return True
                         End If
 
                         strsql = ""
@@ -469,7 +469,7 @@ Public Module CareWorks2G
                         If Len(Trim(clsgen1.Tables(0).Rows(i).Item("adm_dt"))) = 0 Then
                             clsgen1.Dispose()
                             MsgBox("The Admission Date Is Empty..Please Check In The Database", MsgBoxStyle.Information, GV_PRODUCTNAME)
-                            Exit Function
+                            Return True
                         End If
                         adm_dt = CDate(clsgen1.Tables(0).Rows(i).Item("adm_dt"))
                         strsql = "select data1 from rulemst where ruleId=224"
@@ -479,7 +479,7 @@ Public Module CareWorks2G
                         Else
                             Rs_rulemst.Dispose()
                             MsgBox("Please Enter The Cut Off Date In The Rule Master", MsgBoxStyle.Information, GV_PRODUCTNAME)
-                            Exit Function
+                            Return True
                         End If
 
                         strsql = ""
@@ -611,7 +611,7 @@ Public Module CareWorks2G
                     For i = 0 To clsgen1.Tables(0).Rows.Count - 1
                         If Len(Trim(clsgen1.Tables(0).Rows(i).Item("adm_dt"))) = 0 Then
                             MsgBox("The Admission Date Is Empty..Please Check In The Database", MsgBoxStyle.Information, GV_PRODUCTNAME)
-                            Exit Function
+                            Return True
                         End If
                         adm_dt = CDate(clsgen1.Tables(0).Rows(i).Item("adm_dt"))
                         str = "select data1 from rulemst where ruleId=224"
@@ -620,7 +620,7 @@ Public Module CareWorks2G
                             cut_off_date = CDate(Rs_rulemst.Tables(0).Rows(i).Item("data1"))
                         Else
                             MsgBox("Please Enter The Cut Off Date In The Rule Master", MsgBoxStyle.Information, GV_PRODUCTNAME)
-                            Exit Function
+                            Return True
                         End If
                         str = ""
                         Rs_rulemst.Dispose()

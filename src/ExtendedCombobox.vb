@@ -11,7 +11,7 @@ Public Module ExtendedCombobox
         Select Case e.KeyCode
             ' Back and Delete exit here, or the text just erased would be filled straight back in
             ' from the list.
-            Case Keys.Back, Keys.Enter, Keys.Delete, Keys.Shift, Keys.Control _
+            Case Keys.Back, Keys.Enter, Keys.Delete, Keys.ShiftKey, Keys.ControlKey _
                 , Keys.End, Keys.Home, Keys.Up, Keys.Down, Keys.Left, Keys.Right
                 Exit Sub
 

@@ -241,10 +241,7 @@ Public Module GeneralModule
         yr = Mid(strInputDate, k + 1)
         'Assemble MDY with the given parts
         mdy = mon & "/" & day & "/" & yr
-        mdyResult = CDate(mdy)
-
-        'Return only the Date in M/dd/yyyy format, no time
-        mdyResult = CDate(Format(mdyResult, "M/dd/yyyy"))
+        mdyResult = DateSerial(yr, mon, day)
         Return mdyResult
     End Function
     Public Function cheDate(ByRef txtDate As Object) As Boolean
@@ -307,6 +304,7 @@ Public Module GeneralModule
         Else
             intMV = intMV
         End If
+        If intMV < 0 Then intMV = intMV + 12 : intYV = intYV - 1
         txty.Text = CStr(intYV)
         txtM.Text = CStr(intMV)
         txtD.Text = CStr(intDV)
@@ -379,9 +377,7 @@ Public Module GeneralModule
                             Else
 
                                 strInputDate = CStr(mon) & "/" & CStr(intDay) & "/" & CStr(yr)
-                                d1 = CDate(strInputDate)
-                                'Return only the Date in M/dd/yyyy format, no time
-                                d1 = CDate(Format(d1, "MM/dd/yyyy"))
+                                d1 = DateSerial(yr, mon, intDay)
                                 If d1 > Date.Today Then
                                     txty.Text = ""
                                     txtM.Text = ""
@@ -756,7 +752,7 @@ ExitGetYMD:
         units(10) = "Eleven "
         units(11) = "Twelve "
         units(12) = "Thirteen "
-        units(13) = "Forteen "
+        units(13) = "Fourteen "
         units(14) = "Fifteen "
         units(15) = "Sixteen "
         units(16) = "Seventeen "
@@ -846,7 +842,7 @@ ExitGetYMD:
         units(10) = "Eleven "
         units(11) = "Twelve "
         units(12) = "Thirteen "
-        units(13) = "Forteen "
+        units(13) = "Fourteen "
         units(14) = "Fifteen "
         units(15) = "Sixteen "
         units(16) = "Seventeen "
@@ -895,6 +891,7 @@ ExitGetYMD:
                     Else
                         If i = 2 Then
                             CONVERT_TOWORDnEW = CONVERT_TOWORDnEW & denom(2 + 4) & " "
+                            If Val(mamt(4)) = 0 And Val(mamt(5)) = 0 Then CONVERT_TOWORDnEW = CONVERT_TOWORDnEW & denom(4) & " "
                         Else
                             CONVERT_TOWORDnEW = CONVERT_TOWORDnEW & denom(i) & " "
                         End If
@@ -1046,7 +1043,7 @@ ExitGetYMD:
                 Lst.Items(iCnt).SubItems.Add(ds.Tables(0).Rows(iCnt).Item("ip_no"))
                 Lst.Items(iCnt).SubItems.Add(ds.Tables(0).Rows(iCnt).Item("Ptnname"))
                 Lst.Items(iCnt).SubItems.Add(ds.Tables(0).Rows(iCnt).Item("dcd"))
-                MyTime = Format(ds.Tables(0).Rows(iCnt).Item("req_date"), "dd/MM/yyyy") & " " & Format(ds.Tables(0).Rows(iCnt).Item("req_time"), "hh:mm")
+                MyTime = Format(ds.Tables(0).Rows(iCnt).Item("req_date"), "dd/MM/yyyy") & " " & Format(ds.Tables(0).Rows(iCnt).Item("req_time"), "HH:mm")
                 Lst.Items(iCnt).SubItems.Add(MyTime)
             Next
             If Lst.Items.Count > 0 Then
@@ -1081,7 +1078,7 @@ ExitGetYMD:
                 dcd = ds.Tables(0).Rows(iCnt).Item("dcd")
                 Ipnumber = ds.Tables(0).Rows(iCnt).Item("ip_no")
                 Ptnname = ds.Tables(0).Rows(iCnt).Item("Ptnname")
-                MyTime = Format(ds.Tables(0).Rows(iCnt).Item("req_date"), "dd/MM/yyyy") & " " & Format(ds.Tables(0).Rows(iCnt).Item("req_time"), "hh:mm")
+                MyTime = Format(ds.Tables(0).Rows(iCnt).Item("req_date"), "dd/MM/yyyy") & " " & Format(ds.Tables(0).Rows(iCnt).Item("req_time"), "HH:mm")
                 FillNstRequest = Nstnumber & "||" & Ipnumber & "||" & Ptnname & "||" & dcd & "||" & MyTime
             Next
         Else
@@ -1359,7 +1356,7 @@ Err_Line:
     End Sub
     Public Sub SetControlsProperties(ByVal FormName As Form)
         Dim ds As DataSet
-        Dim ctrl As Object = New Object
+        Dim ctrl As Object = Nothing
         Dim sControlType, sControlName, sPropertyValue As String
 
         Try
@@ -1528,8 +1525,8 @@ Err_Line:
     Public Sub setRes800(Optional ByVal frm As Form = Nothing)
 
         On Error Resume Next
-        frm.Width = frmWidth
-        frm.Height = frmHeight
+        frm.Width = frmWidth \ 15
+        frm.Height = frmHeight \ 15
         frm.WindowState = FormWindowState.Normal
 
     End Sub

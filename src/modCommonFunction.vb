@@ -296,7 +296,7 @@ Public Module modCommonFunction
         Next
         strQuery = strQuery & ") }"
     End Sub
-    Public Function NullChkRtnValue(ByVal RsField As DataColumn, ByVal FieldType As modCommonFunction.FieldType) As Object
+    Public Function NullChkRtnValue(ByVal RsField As Object, ByVal FieldType As modCommonFunction.FieldType) As Object
         If IsDBNull(RsField) Then
             Select Case FieldType
                 Case modCommonFunction.FieldType.StringType

@@ -21,6 +21,20 @@ Public Class ComboTests
     End Sub
 
     <Fact>
+    Public Sub ShiftAndControlKeysLeaveTheCompletion()
+        Using frm As New Form, combo As New ComboBox
+            combo.Items.AddRange({"Azithromycin 250 mg", "Amoxicillin 500 mg"})
+            frm.Controls.Add(combo)
+            frm.Show()
+            For Each typed As KeyEventArgs In {New KeyEventArgs(Keys.A Or Keys.Shift), New KeyEventArgs(Keys.ShiftKey), New KeyEventArgs(Keys.Z), New KeyEventArgs(Keys.ControlKey), New KeyEventArgs(Keys.I)}
+                If typed.KeyCode <> Keys.ShiftKey AndAlso typed.KeyCode <> Keys.ControlKey Then combo.SelectedText = If(typed.Shift, "A", typed.KeyCode.ToString().ToLower())
+                AutoCompleteCombo_KeyUp(combo, typed)
+            Next
+            Assert.Equal("Azithromycin 250 mg 3 16", combo.Text & " " & combo.SelectionStart & " " & combo.SelectionLength)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ListIndexOfAValueOnABoundCombo()
         Using frm As New Form, combo As New ComboBox
             Dim table As New DataTable

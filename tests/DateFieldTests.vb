@@ -1,5 +1,3 @@
-Imports System.Globalization
-
 Public Class DateFieldTests
     Public Sub New()
         Database.Open()
@@ -46,20 +44,21 @@ Public Class DateFieldTests
     Public Sub YearsMonthsAndDaysSinceADate()
         Dim born As New Date(Date.Today.Year - 20, Date.Today.Month, 1)
         Dim y As New TextBox, m As New TextBox, d As New TextBox
-        Dim culture As CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-        ' GetYMD, like GetDateTime, hands CDate the month first.
-        Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
-        Try
-            Assert.Equal(born, GetYMD(born.ToString("dd-MM-yyyy"), y, m, d))
-            Assert.Equal("20 0 " & (Date.Today.Day - 1), y.Text & " " & m.Text & " " & d.Text)
-            GetYMD("01-01-1800", y, m, d)
+        Assert.Equal(born, GetYMD(born.ToString("dd-MM-yyyy"), y, m, d))
+        Assert.Equal("20 0 " & (Date.Today.Day - 1), y.Text & " " & m.Text & " " & d.Text)
+        Assert.Equal(New Date(1990, 6, 20), GetYMD("20-06-1990", y, m, d))
+        For Each cleared As String In {Date.Today.AddDays(3).ToString("dd-MM-yyyy"), "01-01-1800"}
+            y.Text = "1"
+            GetYMD(cleared, y, m, d)
             Assert.Equal("", y.Text & m.Text & d.Text)
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = culture
-        End Try
+        Next
         Assert.Equal(born, GetYMD1(born, y, m, d))
         Assert.Equal("20 0 " & (Date.Today.Day - 1), y.Text & " " & m.Text & " " & d.Text)
         Assert.True(y.ReadOnly AndAlso m.ReadOnly AndAlso d.ReadOnly)
+        ' A day later in this month, thirty years ago: the day borrow takes a month, and that a year.
+        Dim later As New Date(Date.Today.Year - 30, Date.Today.Month, Math.Min(Date.Today.Day + 1, Date.DaysInMonth(Date.Today.Year - 30, Date.Today.Month)))
+        GetYMD1(later, y, m, d)
+        Assert.Equal(If(later.Day > Date.Today.Day, "29 11 " & (Date.DaysInMonth(later.Year, later.Month) - 1), "30 0 0"), y.Text & " " & m.Text & " " & d.Text)
     End Sub
 
     <Fact>

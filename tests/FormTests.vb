@@ -13,7 +13,7 @@ Public Class FormTests
         Using frm As New Form With {.Name = "WardForm"}, panel As New Panel, name As New TextBox With {.Name = "txtName"}, fixed As New TextBox With {.ReadOnly = True, .Top = 30}, label As New Label
             panel.Controls.Add(name)
             frm.Controls.AddRange({panel, fixed})
-            setForm(frm)
+            Assert.Empty(Dialogs.Answer(Sub() setForm(frm)))
             Assert.Equal("Nurse Station", frm.Text)
             Assert.Equal(CharacterCasing.Upper, name.CharacterCasing)
             Assert.Equal({Color.White, ReadOnlyColour}, {name.BackColor, fixed.BackColor})
@@ -47,8 +47,10 @@ Public Class FormTests
             Assert.True(save.Font.Bold)
             Assert.Equal("Selraro Systems && Services Limited", footer.Text)
             Assert.Equal("Nurse Station", frm.Text)
+            frm.WindowState = FormWindowState.Maximized
             setRes800(frm)
             Assert.Equal(FormWindowState.Normal, frm.WindowState)
+            Assert.Equal(New Size(800, 600), frm.Size)
         End Using
         Dim first As New Label, last As New Label, middle As New Label
         GetPatientCaption(first, last, middle)

@@ -1,5 +1,3 @@
-Imports System.Globalization
-
 Public Class HelperTests
     <Fact>
     Public Sub DatesAndTimesTakenAsText()
@@ -11,16 +9,10 @@ Public Class HelperTests
     End Sub
 
     <Fact>
-    Public Sub DayFirstTextBecomesADateOnAMonthFirstSystem()
-        ' GetDateTime hands CDate the month first, as a month-first system reads it.
-        Dim culture As CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
-        Try
-            Assert.Equal(New Date(2026, 12, 15), GetDateTime("15-12-2026"))
-            Assert.Equal(New Date(2026, 1, 5), GetDateTime("05.01.2026"))
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = culture
-        End Try
+    Public Sub DayFirstTextBecomesADate()
+        Assert.Equal(New Date(2026, 12, 15), GetDateTime("15.12.2026"))
+        Assert.Equal(New Date(2025, 2, 28), GetDateTime("28/02/2025"))
+        Assert.Equal(New Date(2026, 1, 5), GetDateTime("05-01-2026"))
     End Sub
 
     <Fact>
@@ -39,8 +31,11 @@ Public Class HelperTests
     <Fact>
     Public Sub TextAndSystemHelpers()
         Assert.Equal({"d", "x", "0"}, {ChkIsnull(DBNull.Value, "d"), ChkIsnull("x", "d"), CStr(ChkIsnull(Nothing, 0))})
-        Dim column As New DataColumn("x")
-        Assert.Same(column, NullChkRtnValue(column, modCommonFunction.FieldType.StringType))
+        Dim table As New DataTable
+        table.Columns.Add("dcd")
+        table.Rows.Add(DBNull.Value)
+        table.Rows.Add("Mr.")
+        Assert.Equal({"", "Mr."}, table.Rows.Cast(Of DataRow).Select(Function(r) NullChkRtnValue(r("dcd"), modCommonFunction.FieldType.StringType)).ToArray())
         Dim query As String = ""
         GenerateProcString(query, "GetPatient", 3)
         Assert.Equal(" {call GetPatient(?, ?, ?) }", query)

@@ -12,6 +12,14 @@ Public Class MoneyTests
     End Sub
 
     <Fact>
+    Public Sub FourteenAndWholeLakhsAreSpelt()
+        strCurr = "Rs/Rupees/N/Paise"
+        Assert.Equal(" Eight Hundred Fourteen  And Five  Paise Only.", CONVERT_TOWORD(814.05))
+        Assert.Equal(" Fourteen  Only.", CONVERT_TOWORDnEW(14))
+        Assert.Equal(" Five Hundred Thousand Only.", CONVERT_TOWORDnEW(500000))
+    End Sub
+
+    <Fact>
     Public Sub RoundOffGoesBothWays()
         Assert.Equal(6.0, CalcROff(5.55))
         Assert.Equal(5.0, CalcROff(5.45))

@@ -10,11 +10,11 @@ Public Class NursingTests
             SetListHeader(list)
             Assert.Equal({"Request No", "Ip No", "Name", "Ward", "Request Date And Time"}, list.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Text).ToArray())
             FillNstRequestListBox(list, 1, 9)
-            Assert.Equal({"71", "500", "Rao Anil K", "Ward A", "02-12-2026 02:45"}, list.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text).ToArray())
+            Assert.Equal({"71", "500", "Rao Anil K", "Ward A", "02-12-2026 14:45"}, list.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text).ToArray())
             Assert.Equal(1, list.Items.Count)
             Assert.True(list.Items(0).Selected)
         End Using
-        Assert.Equal("71||500||Rao Anil K||Ward A||02-12-2026 02:45", FillNstRequest(1, 9))
+        Assert.Equal("71||500||Rao Anil K||Ward A||02-12-2026 14:45", FillNstRequest(1, 9))
         Assert.Equal("", FillNstRequest(1, 77))
     End Sub
 

@@ -86,4 +86,19 @@ Public Class RateTests
             F2Help.ExecuteQuery("update rulemst set data1 = '1' where ruleid = 12")
         End Try
     End Sub
+
+    <Fact>
+    Public Sub MissingCutOffRuleIsToldAndNoRateFound()
+        F2Help.ExecuteQuery("delete from rulemst where ruleid = 224")
+        Try
+            Dim share As Double, found() As Boolean = Nothing
+            Dim boxes = Dialogs.Answer(Sub() found = {calRate(0, 10, 101, 1, lvIpNo:=500), calShare(10, 101, 1, 0, share, lvIpNo:=500),
+                                                      CompRate(0, 10, 101, 20, 201, 1, 4, lvIpNo:=500), CompRate(0, 10, 101, 200.0, 20, 201, 1, 4, lvIpNo:=500)})
+            Assert.Equal({True, True, True, True}, found)
+            Assert.Equal(4, boxes.Count)
+            Assert.All(boxes, Sub(b) Assert.Equal("Please Enter The Cut Off Date In The Rule Master", b.Text))
+        Finally
+            F2Help.ExecuteQuery("insert into rulemst (ruleid, data1) values (224, '2024-04-01')")
+        End Try
+    End Sub
 End Class

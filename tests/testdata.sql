@@ -68,6 +68,7 @@ INSERT INTO nst_tst_ord_det (req_no, ip_no, chrg_cd, tst_code, req_date, req_tim
 INSERT INTO nst_tst_ord_det (req_no, ip_no, chrg_cd, tst_code, req_date, req_time, ord_status) VALUES (71, 500, 9, 91, '2026-12-02 00:00:00', '1900-01-01 14:45:00', 1);
 INSERT INTO bnk_gl VALUES (1, 'State Bank');
 GO
+INSERT INTO cwfrmsetup VALUES ('1', 1, 1, 5, 2, 'WardForm', 'TextBox', 'txtGone', '', 'CharacterCasing', '2');
 INSERT INTO cwfrmsetup VALUES ('1', 1, 1, 5, 2, 'WardForm', 'TextBox', 'txtName', '', 'CharacterCasing', '1');
 INSERT INTO CTRL_IMAGING VALUES ('Form', NULL, 'Ivory', 'Maroon', 'Arial', 9, 0);
 INSERT INTO CTRL_IMAGING VALUES ('Button', NULL, 'LightBlue', 'Navy', 'Arial', 10, 1);
