@@ -7,16 +7,11 @@ Public Class MoneyTests
         Assert.Equal(" Twelve  And Seventy Five  Paise Only.", CONVERT_TOWORD(12.75))
         Assert.Equal(" Twelve Lakhs Thirty Four Thousand Five Hundred And Sixty Seven  Only.", CONVERT_TOWORDnEW(1234567))
         Assert.Equal("", CONVERT_TOWORD(0))
-        strCurr = "$/Dollars/M/Cents"
-        Assert.Equal(" Twelve Millions Thirty Four Thousand Five Hundred Sixty Seven  And Twenty Five  Cents Only.", CONVERT_TOWORD(1234567.25))
-    End Sub
-
-    <Fact>
-    Public Sub FourteenAndWholeLakhsAreSpelt()
-        strCurr = "Rs/Rupees/N/Paise"
         Assert.Equal(" Eight Hundred Fourteen  And Five  Paise Only.", CONVERT_TOWORD(814.05))
         Assert.Equal(" Fourteen  Only.", CONVERT_TOWORDnEW(14))
         Assert.Equal(" Five Hundred Thousand Only.", CONVERT_TOWORDnEW(500000))
+        strCurr = "$/Dollars/M/Cents"
+        Assert.Equal(" Twelve Millions Thirty Four Thousand Five Hundred Sixty Seven  And Twenty Five  Cents Only.", CONVERT_TOWORD(1234567.25))
     End Sub
 
     <Fact>
