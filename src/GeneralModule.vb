@@ -227,9 +227,8 @@ Public Module GeneralModule
         strInputDate = Replace(strInputDate, "-", "/")
         strInputDate = Replace(strInputDate, ".", "/")
 
-        'Convert DDMMYYDYY date into MDY 
+        'Take the DDMMYYYY date apart
         Dim i, j, k, mon, day, yr As Integer
-        Dim mdy As String
         j = InStr(strInputDate, "/") 'Returns the index of the first dash
         k = InStrRev(strInputDate, "/") 'Returns the index of the last dash
 
@@ -239,8 +238,7 @@ Public Module GeneralModule
         mon = Mid(strInputDate, j + 1, k - (j + 1))
         'Take the YY part and convert it to Int. The year
         yr = Mid(strInputDate, k + 1)
-        'Assemble MDY with the given parts
-        mdy = mon & "/" & day & "/" & yr
+        'Build the date from the given parts
         mdyResult = DateSerial(yr, mon, day)
         Return mdyResult
     End Function
@@ -325,7 +323,7 @@ Public Module GeneralModule
         strInputDate = Replace(strInputDate, "-", "/")
         strInputDate = Replace(strInputDate, ".", "/")
 
-        'Convert DDMMYYYY date into MDY 
+        'Take the DDMMYYYY date apart
         Dim i, j, k, mon, intDay, yr As Integer
         Dim mdy As String
         j = InStr(strInputDate, "/") 'Returns the index of the first dash
@@ -376,7 +374,6 @@ Public Module GeneralModule
                                 txtD.Text = ""
                             Else
 
-                                strInputDate = CStr(mon) & "/" & CStr(intDay) & "/" & CStr(yr)
                                 d1 = DateSerial(yr, mon, intDay)
                                 If d1 > Date.Today Then
                                     txty.Text = ""
