@@ -129,7 +129,7 @@ Public Module CareWorks2G
     ''' the working directory at the moment of the call.
     ''' </summary>
     Public Sub callExecute(ByRef clickname As String, ByRef callexec As String)
-        Dim intShowCmd As Object
+        Dim intShowCmd As Object = vbNormalFocus
         Dim hwnd As Integer
 
         If clickname = "button1" Then
@@ -313,14 +313,15 @@ Public Module CareWorks2G
             clsgen1.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, GV_PRODUCTNAME)
-            Exit Function
+            Return True
         End Try
 
     End Function
 
     ''' <summary>
     ''' Puts a component's percentage or amount into CompVal. Returns True when the scheme or the
-    ''' component row is missing. The scheme and cut-off steps are the same as in calRate.
+    ''' component row is missing or the look-up fails. The scheme and cut-off steps are the same as
+    ''' in calRate.
     ''' </summary>
     Public Function CompRate(ByRef lvArCd As Object, ByRef lvChrgCd As Object, ByRef lvSrvCd As Object, ByRef lvCompChrgCd As Object, ByRef lvCompSrvCd As Object, ByRef lvPtnClsCd As Object, ByRef lvCompNo As Object, Optional ByRef lvfree_flag As Object = Nothing, Optional ByRef CompVal As Object = Nothing, Optional ByRef ErrMsg1 As Object = Nothing, Optional ByRef lvIpNo As Object = Nothing) As Boolean
         Dim strsql As String
@@ -420,6 +421,7 @@ Public Module CareWorks2G
             Rs_rulemst.Dispose()
         Catch ex As System.Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, GV_PRODUCTNAME)
+            CompRate = True
         End Try
     End Function
 
@@ -524,6 +526,7 @@ Public Module CareWorks2G
             End If
         Catch ex As System.Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, GV_PRODUCTNAME)
+            CompRate = True
         End Try
     End Function
 
@@ -568,11 +571,12 @@ Public Module CareWorks2G
             clsgen1.Dispose()
         Catch ex As System.Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, GV_PRODUCTNAME)
+            CompRateMst = True
         End Try
     End Function
     ''' <summary>
     ''' Puts the share percentage from srv_mst_rt into Share. Returns True when the scheme or the
-    ''' rate row is missing.
+    ''' rate row is missing or the look-up fails.
     ''' </summary>
     Public Function calShare(ByRef lvChrgCd As Integer, ByRef lvSrvCd As Integer, ByRef lvPtnClsCd As Integer, ByRef lvArCd As Integer, ByRef Share As Double, Optional ByRef ErrMsg1 As String = vbNullString, Optional ByRef lvIpNo As Integer = 0) As Boolean
         Dim str As String
@@ -656,7 +660,7 @@ Public Module CareWorks2G
             clsgen1.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, GV_PRODUCTNAME)
-
+            calShare = True
         End Try
     End Function
 

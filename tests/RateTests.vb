@@ -88,12 +88,16 @@ Public Class RateTests
     End Sub
 
     <Fact>
-    Public Sub MissingCutOffRuleIsToldAndNoRateFound()
+    Public Sub MissingCutOffRuleOrFailedLookUpIsToldAndNoRateFound()
+        Dim share As Double, found() As Boolean = Nothing
+        Dim lookUps = Function(ipNo As Object) Dialogs.Answer(Sub() found = {calRate(0, 10, 101, 1, lvIpNo:=ipNo), calShare(10, 101, 1, 0, share, lvIpNo:=ipNo),
+                                                                          CompRate(0, 10, 101, 20, 201, 1, 4, lvIpNo:=ipNo), CompRate(0, 10, 101, 200.0, 20, 201, 1, 4, lvIpNo:=ipNo)})
+        ' Admission 600 has no admission date, so reading it fails.
+        Assert.Equal(4, lookUps(600).Count)
+        Assert.Equal({True, True, True, True}, found)
         F2Help.ExecuteQuery("delete from rulemst where ruleid = 224")
         Try
-            Dim share As Double, found() As Boolean = Nothing
-            Dim boxes = Dialogs.Answer(Sub() found = {calRate(0, 10, 101, 1, lvIpNo:=500), calShare(10, 101, 1, 0, share, lvIpNo:=500),
-                                                      CompRate(0, 10, 101, 20, 201, 1, 4, lvIpNo:=500), CompRate(0, 10, 101, 200.0, 20, 201, 1, 4, lvIpNo:=500)})
+            Dim boxes = lookUps(500)
             Assert.Equal({True, True, True, True}, found)
             Assert.Equal(4, boxes.Count)
             Assert.All(boxes, Sub(b) Assert.Equal("Please Enter The Cut Off Date In The Rule Master", b.Text))

@@ -43,6 +43,7 @@ INSERT INTO srv_cmpnt_amt VALUES (1, 10, 101, 20, 201, 4, 1, 12.5, 10);
 INSERT INTO srv_cmpnt VALUES (1, 10, 101, 20, 201, 4);
 INSERT INTO ip_ptn_vst VALUES (500, 900, '2024-05-01 10:00:00', 7);
 INSERT INTO ip_ptn_vst VALUES (400, 901, '2024-03-01 10:00:00', 7);
+INSERT INTO ip_ptn_vst VALUES (600, 902, NULL, 7);
 INSERT INTO cd_dcd VALUES (2, 7, 'Ward A');
 INSERT INTO ptn_mst1 VALUES (900, 1, 'Rao', 'Anil', 'K');
 INSERT INTO ptn_mst1 VALUES (901, 1, 'Das', 'Mira', 'P');
