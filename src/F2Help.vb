@@ -24,18 +24,18 @@ Public Module F2Help
         Me.ParamID = l_DsIDParams.Tables(0).Rows(0).Item("ParamID")
         Me.ParamType = l_DsIDParams.Tables(0).Rows(0).Item("ParamType")
         Me.ParamName = l_DsIDParams.Tables(0).Rows(0).Item("ParamName")
-        Me.ParamDescription = l_DsIDParams.Tables(0).Rows(0).Item("ParamDescription")
-        Me.ParamValue1 = l_DsIDParams.Tables(0).Rows(0).Item("ParamValue1")
-        Me.ParamValue2 = l_DsIDParams.Tables(0).Rows(0).Item("ParamValue2")
-        Me.ForUserID = l_DsIDParams.Tables(0).Rows(0).Item("ForUserID")
-        Me.modcd = l_DsIDParams.Tables(0).Rows(0).Item("modcd")
-        Me.submodcd = l_DsIDParams.Tables(0).Rows(0).Item("submodcd")
+        Me.ParamDescription = NullChkRtnValue(l_DsIDParams.Tables(0).Rows(0).Item("ParamDescription"), FieldType.StringType)
+        Me.ParamValue1 = NullChkRtnValue(l_DsIDParams.Tables(0).Rows(0).Item("ParamValue1"), FieldType.StringType)
+        Me.ParamValue2 = NullChkRtnValue(l_DsIDParams.Tables(0).Rows(0).Item("ParamValue2"), FieldType.StringType)
+        Me.ForUserID = NullChkRtnValue(l_DsIDParams.Tables(0).Rows(0).Item("ForUserID"), FieldType.StringType)
+        Me.modcd = NullChkRtnValue(l_DsIDParams.Tables(0).Rows(0).Item("modcd"), FieldType.IntegerType)
+        Me.submodcd = NullChkRtnValue(l_DsIDParams.Tables(0).Rows(0).Item("submodcd"), FieldType.IntegerType)
         Me.Isactive = l_DsIDParams.Tables(0).Rows(0).Item("Isactive")
-        Me.crtdttm = l_DsIDParams.Tables(0).Rows(0).Item("crtdttm")
-        Me.crtusrid = l_DsIDParams.Tables(0).Rows(0).Item("crtusrid")
-        Me.updtdttm = l_DsIDParams.Tables(0).Rows(0).Item("updtdttm")
-        Me.updtusrid = l_DsIDParams.Tables(0).Rows(0).Item("updtusrid")
-        Me.verno = l_DsIDParams.Tables(0).Rows(0).Item("verno")
+        Me.crtdttm = NullChkRtnValue(l_DsIDParams.Tables(0).Rows(0).Item("crtdttm"), FieldType.DateType)
+        Me.crtusrid = NullChkRtnValue(l_DsIDParams.Tables(0).Rows(0).Item("crtusrid"), FieldType.StringType)
+        Me.updtdttm = NullChkRtnValue(l_DsIDParams.Tables(0).Rows(0).Item("updtdttm"), FieldType.DateType)
+        Me.updtusrid = NullChkRtnValue(l_DsIDParams.Tables(0).Rows(0).Item("updtusrid"), FieldType.StringType)
+        Me.verno = NullChkRtnValue(l_DsIDParams.Tables(0).Rows(0).Item("verno"), FieldType.IntegerType)
       End If
       l_DsIDParams.Dispose()
       l_DsIDParams = Nothing
@@ -295,6 +295,7 @@ Public Module F2Help
 
     Dim Data As String
     Data = FileSys.ReadLine
+    FileSys.Close()
     Dim File As String
     File = db.Decrypt(Data)
     Dim server As String = Split(Split(File, ";")(0), "=")(1)
@@ -347,6 +348,7 @@ Public Module F2Help
     End If
     Dim Data As String
     Data = FileSys.ReadLine
+    FileSys.Close()
     Dim File As String
     File = db.Decrypt(Data)
     Dim server As String = Split(Split(File, ";")(0), "=")(1)
@@ -393,7 +395,7 @@ Public Module F2Help
       Dim lv_ParamValue1 As String
       For i As Integer = 0 To l_DsIDParams.Tables(0).Rows.Count - 1
         lv_ParamName = l_DsIDParams.Tables(0).Rows(i).Item("ParamName")
-        lv_ParamValue1 = l_DsIDParams.Tables(0).Rows(i).Item("ParamValue1")
+        lv_ParamValue1 = NullChkRtnValue(l_DsIDParams.Tables(0).Rows(i).Item("ParamValue1"), FieldType.StringType)
         ReportDocument.DataDefinition.FormulaFields.Item(lv_ParamName).Text = "'" & lv_ParamValue1 & "'"
       Next
     End If
@@ -406,7 +408,7 @@ Public Module F2Help
     If l_DsIDParams.Tables(0).Rows.Count > 0 Then
       Dim lv_ParamValue1 As String
       Dim lv_IParamValue1 As Integer
-      lv_ParamValue1 = l_DsIDParams.Tables(0).Rows(0).Item("ParamValue1")
+      lv_ParamValue1 = NullChkRtnValue(l_DsIDParams.Tables(0).Rows(0).Item("ParamValue1"), FieldType.StringType)
       Integer.TryParse(lv_ParamValue1, lv_IParamValue1)
       NetIDParamNCopies = lv_IParamValue1
     End If

@@ -611,6 +611,7 @@ ExitGetYMD:
                     strPath = IIf(IsDBNull(drClone.item("Path")) = True, "", drClone.item("Path"))
                 End While
             End If
+            F2Help.CloseDataReader(drClone)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, Nothing)
         End Try
@@ -726,7 +727,7 @@ ExitGetYMD:
         If lvtype = 1 Then
             fmDis = IIf(IsDBNull(lvdata), "", lvdata)
         ElseIf lvtype = 2 Then
-            fmDis = IIf(IsDBNull(lvdata) = True Or lvdata = 0, "", lvdata)
+            fmDis = IIf(IsDBNull(lvdata) = True Or Val(lvdata) = 0, "", lvdata)
         End If
     End Function
     Public Function CONVERT_TOWORD(ByVal amt As Double) As String
@@ -1207,6 +1208,7 @@ ExitGetYMD:
             obj.CommitExecution()
         Catch ex As Exception
             obj.RollBackExecution()
+            MsgBox(ex.Message, MsgBoxStyle.Information, GV_PRODUCTNAME)
         End Try
 
     End Sub
@@ -1691,7 +1693,7 @@ Err_Line:
     End Sub
 
     Public Function KeyCheck(ByRef Num As Short) As Boolean
-        If (Num >= Asc("0") And Num <= 58) Or _
+        If (Num >= Asc("0") And Num <= Asc("9")) Or _
             Num = System.Windows.Forms.Keys.Space Or _
             Num = System.Windows.Forms.Keys.Back Or _
             Num = System.Windows.Forms.Keys.Enter Then

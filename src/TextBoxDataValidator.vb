@@ -56,13 +56,13 @@ Public Module TextBoxDataValidator
         ElseIf e.KeyChar = ChrW(163) Then
             'TEMP added to solve problem in current version of textboxDatavalidator to not allow pound symbol
             e.Handled = False
-        ElseIf e.KeyChar = Chr(32) Then
+        ElseIf e.KeyChar = Chr(32) And ValidationType <> ValidationTypes.Numeric And ValidationType <> ValidationTypes.NumericDecimal And ValidationType <> ValidationTypes.NumericDecimalWithMinusSign And ValidationType <> ValidationTypes.Currency And ValidationType <> ValidationTypes.DateTextBox Then
             'Space key pressed
             e.Handled = False
             LastWasSpace = True
         Else
-            ' Only keys that are not control characters, space, cent or pound reach this point. So
-            ' space, Enter and backspace are accepted in every mode, including Numeric.
+            ' Only keys that are not control characters, cent or pound reach this point, space only in
+            ' the number and date modes, which refuse it. Enter and backspace are accepted in every mode.
             Select Case ValidationType
 
                 Case ValidationTypes.Alphabetical
@@ -82,9 +82,9 @@ Public Module TextBoxDataValidator
                     If Char.IsNumber(e.KeyChar) = False Then
                         'error here if number comes outside current culture locale
                         If e.KeyChar = CChar(DSep) Then
-                            ' The whole text is checked, so a second separator is refused even
-                            ' when the selection holding the first one would be overwritten.
-                            If (Sender.Text.Contains(DSep)) Then e.Handled = True
+                            ' The text left after the selection is replaced is checked, so a
+                            ' separator may overwrite a selection holding the first one.
+                            If (Sender.Text.Remove(Sender.SelectionStart, Sender.SelectionLength).Contains(DSep)) Then e.Handled = True
                         Else
                             e.Handled = True
                             Exit Select
@@ -93,11 +93,10 @@ Public Module TextBoxDataValidator
                 Case ValidationTypes.NumericDecimalWithMinusSign
                     If Char.IsNumber(e.KeyChar) = False Then
                         If e.KeyChar = CChar(DSep) Then
-                            If (Sender.Text.Contains(DSep)) Then e.Handled = True
+                            If (Sender.Text.Remove(Sender.SelectionStart, Sender.SelectionLength).Contains(DSep)) Then e.Handled = True
                         ElseIf e.KeyChar = "-" Then
-                            ' The minus sign is accepted once, at any position, not only at the
-                            ' start.
-                            If (Sender.Text.Contains("-")) Then e.Handled = True
+                            ' The minus sign is accepted once, at the start.
+                            If (Sender.Text.Contains("-")) Or Sender.SelectionStart > 0 Then e.Handled = True
                         Else
                             e.Handled = True
                             Exit Select
@@ -112,7 +111,7 @@ Public Module TextBoxDataValidator
                             e.Handled = False
                         ElseIf e.KeyChar = CChar(DSep) Then
                             'decimal sep is .
-                            If (Sender.Text.Contains(DSep)) Then e.Handled = True
+                            If (Sender.Text.Remove(Sender.SelectionStart, Sender.SelectionLength).Contains(DSep)) Then e.Handled = True
                         ElseIf e.KeyChar = CChar(CSym) Then
                             'Currency Symbol is $
                             e.Handled = False
@@ -178,12 +177,11 @@ Public Module TextBoxDataValidator
         If Sender.SelectionStart = 0 Then
             LastWasSpace = True
         End If
-        ' When a word starts, the keystroke is suppressed and its upper-case form is appended to
-        ' the end of the text, not inserted at the caret. The caret then moves to the end.
+        ' When a word starts, the keystroke is suppressed and its upper-case form takes the place of
+        ' the selection at the caret. The caret then moves past it.
         If LastWasSpace = True Then
             e.Handled = True
-            Sender.Text += c
-            Sender.Select(Sender.Text.Length, 0)
+            Sender.SelectedText = c
             ' Only the first letter after a space, a backspace over a space, or position 0 is
             ' capitalised. Later letters stay as typed.
             LastWasSpace = False

@@ -380,6 +380,9 @@ Public Module modCommonFunction
         Dim strItemNo As Object
         Dim strItemNo2 As Object
         Dim strItemNo3 As Object
+        Dim strRowItemNo As Object
+        Dim strRowItemNo2 As Object
+        Dim strRowItemNo3 As Object
 
         With spdControl
             .GetText(Col, Row, strItemNo)
@@ -387,18 +390,21 @@ Public Module modCommonFunction
             If Col3 <> 0 Then .GetText(Col3, Row, strItemNo3)
             If strItemNo = "" Then Exit Function
             For intRow = 1 To .MaxRows
+                .GetText(Col, intRow, strRowItemNo)
+                If Col2 <> 0 Then .GetText(Col2, intRow, strRowItemNo2)
+                If Col3 <> 0 Then .GetText(Col3, intRow, strRowItemNo3)
                 If Col2 = 0 Then
-                    If SpdGetValue(spdControl, intRow, Col, FieldType.StringType) = strItemNo And intRow <> Row Then
+                    If strRowItemNo = strItemNo And intRow <> Row Then
                         spdDuplicateColValue = True
                         Exit Function
                     End If
                 ElseIf Col3 = 0 Then
-                    If SpdGetValue(spdControl, intRow, Col, FieldType.StringType) = strItemNo And SpdGetValue(spdControl, intRow, Col2, FieldType.StringType) = strItemNo2 And intRow <> Row Then
+                    If strRowItemNo = strItemNo And strRowItemNo2 = strItemNo2 And intRow <> Row Then
                         spdDuplicateColValue = True
                         Exit Function
                     End If
                 Else
-                    If SpdGetValue(spdControl, intRow, Col, FieldType.StringType) = strItemNo And SpdGetValue(spdControl, intRow, Col2, FieldType.StringType) = strItemNo2 And SpdGetValue(spdControl, intRow, Col3, FieldType.StringType) = strItemNo3 And intRow <> Row Then
+                    If strRowItemNo = strItemNo And strRowItemNo2 = strItemNo2 And strRowItemNo3 = strItemNo3 And intRow <> Row Then
                         spdDuplicateColValue = True
                         Exit Function
                     End If

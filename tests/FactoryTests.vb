@@ -95,5 +95,11 @@ Public Class FactoryTests
         Assert.Equal("B positive", GetDcd("BLOOD", "A"))
         NstSave(8, 81, 500, 70, 1234, 55, 99)
         Assert.Equal("5 99 1234 55", GetFieldValue("select ord_status || ' ' || LabRefNo || ' ' || VoucherNo || ' ' || RefNo from nst_tst_ord_det where req_no = 70"))
+        F2Help.ExecuteQuery("alter table nst_tst_ord_det rename to nst_tst_ord_gone")
+        Try
+            Assert.Contains("nst_tst_ord_det", Dialogs.Answer(Sub() NstSave(8, 81, 500, 70, 1, 1, 1)).Single().Text)
+        Finally
+            F2Help.ExecuteQuery("alter table nst_tst_ord_gone rename to nst_tst_ord_det")
+        End Try
     End Sub
 End Class

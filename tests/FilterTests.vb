@@ -23,12 +23,12 @@ Public Class FilterTests
     Public Sub EachValidationTypeAcceptsAndRefusesItsKeys()
         Dim cases As String() = {K(V.None, "", "a"c), K(V.Alphabetical, "", "a"c), K(V.Alphabetical, "", "1"c), K(V.Alphanumeric, "", "1"c), K(V.Alphanumeric, "", "-"c),
                                  K(V.Numeric, "", "5"c), K(V.Numeric, "", "a"c), K(V.Numeric, "", " "c), K(V.NumericDecimal, "1", "."c), K(V.NumericDecimal, "1.5", "."c),
-                                 K(V.NumericDecimal, "", "x"c), K(V.NumericDecimalWithMinusSign, "1", "-"c), K(V.NumericDecimalWithMinusSign, "-1", "-"c),
+                                 K(V.NumericDecimal, "", "x"c), K(V.NumericDecimalWithMinusSign, "", "-"c), K(V.NumericDecimalWithMinusSign, "-1", "-"c),
                                  K(V.Currency, "1", ","c), K(V.Currency, "1.5", "."c), K(V.Currency, "", "x"c), K(V.DateTextBox, "1", "/"c), K(V.DateTextBox, "1", "a"c),
                                  K(V.DateTextBox, "1", "-"c), K(V.CapitaliseEachWordAlphabetical, "", "1"c), K(V.CapitaliseEachWordAlphanumeric, "", "%"c)}
         Assert.Equal({"None a accepted", "Alphabetical a accepted", "Alphabetical 1 refused", "Alphanumeric 1 accepted", "Alphanumeric - refused",
-                      "Numeric 5 accepted", "Numeric a refused", "Numeric   accepted", "NumericDecimal 1. accepted", "NumericDecimal 1.5. refused",
-                      "NumericDecimal x refused", "NumericDecimalWithMinusSign 1- accepted", "NumericDecimalWithMinusSign -1- refused",
+                      "Numeric 5 accepted", "Numeric a refused", "Numeric   refused", "NumericDecimal 1. accepted", "NumericDecimal 1.5. refused",
+                      "NumericDecimal x refused", "NumericDecimalWithMinusSign - accepted", "NumericDecimalWithMinusSign -1- refused",
                       "Currency 1, accepted", "Currency 1.5. refused", "Currency x refused", "DateTextBox 1/ accepted", "DateTextBox 1a refused",
                       "DateTextBox 1- refused", "CapitaliseEachWordAlphabetical 1 refused", "CapitaliseEachWordAlphanumeric % refused"}, cases)
     End Sub
@@ -42,6 +42,9 @@ Public Class FilterTests
             If Not e.Handled Then box.AppendText(key)
         Next
         Assert.Equal("Ram Kumar 2", box.Text)
+        box.Select(0, 3)
+        ValidateTextBox(ValidationTypes.CapitaliseEachWordAlphanumeric, box, New KeyPressEventArgs("s"c))
+        Assert.Equal("S Kumar 2", box.Text)
     End Sub
 
     Private Shared Sub OnShownForm(ByVal test As Action(Of Form, TextBox, TextBox))

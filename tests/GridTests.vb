@@ -1,6 +1,18 @@
 Imports System.Drawing
 
 Public Class GridTests
+    ''' <summary>
+    ''' A spread that is no DataGridView: text by column and row, and MaxRows.
+    ''' </summary>
+    Public Class Sheet
+        Public ReadOnly Cells(2, 3) As Object
+        Public ReadOnly Property MaxRows As Integer = 3
+
+        Public Sub GetText(ByVal col As Integer, ByVal row As Integer, ByRef value As Object)
+            value = Cells(col, row)
+        End Sub
+    End Class
+
     Private Shared Function Grid(Of T As {DataGridView, New})(ByVal rows As Integer) As T
         Dim g As New T With {.AllowUserToAddRows = False, .ColumnCount = 3, .RowCount = rows}
         Return g
@@ -81,5 +93,8 @@ Public Class GridTests
         Assert.Equal({True, False, True, False}, {spdDuplicateColValue(spd, 1, 3), spdDuplicateColValue(spd, 1, 2), spdDuplicateColValue(spd, 1, 3, 2), spdDuplicateColValue(spd, 1, 2, 2)})
         spd.Rows(2).Cells(1).Value = Nothing
         Assert.False(spdDuplicateColValue(spd, 1, 2))
+        Dim sheet As New Sheet
+        sheet.Cells(1, 1) = "A" : sheet.Cells(1, 3) = "A"
+        Assert.True(spdDuplicateColValue(sheet, 1, 3))
     End Sub
 End Class

@@ -30,6 +30,6 @@ Public Class MoneyTests
         Assert.Equal("12,34,567.50", putCommas1(1234567.5))
         Assert.Equal("    12", NumAlign(6, "12"))
         Assert.Equal("12    ", NumAlign2(6, "12"))
-        Assert.Equal("", fmDis(2, "0"))
+        Assert.Equal({"", ""}, {fmDis(2, "0"), fmDis(2, "")})
     End Sub
 End Class
