@@ -12,7 +12,7 @@ Public Class DBOraFactory
     Public Shared tranORA As Object = New Object
     ''' <summary>
     ''' Shared, so a "Y" set by one caller makes every later ExecuteDataSet and ExecuteNonQuery,
-    ''' through any instance, enlist in tranORA.
+    ''' through any instance, enlist in tranORA until that transaction is committed or rolled back.
     ''' </summary>
     Public Shared m_bTransactional As String
     Public Property Transactional() As String
@@ -48,9 +48,10 @@ Public Class DBOraFactory
         ' Without a prior BeginExecution("Y"), nothing is committed.
         If Transactional = "Y" Then
             tranORA.Commit()
+            Transactional = "N"
         End If
         ' Finalize here only calls the base finalizer. It neither closes connections nor clears
-        ' tranORA or Transactional.
+        ' tranORA.
         Me.Finalize()
     End Sub
     ''' <summary>
@@ -224,13 +225,13 @@ Public Class DBOraFactory
             End If
             ExecuteDataSet = OraDataSet
         Catch OraEx As OracleClient.OracleException
-            If Transactional = "Y" Then tranORA.Rollback()
+            RollBackExecution()
             Throw (New System.Exception(OraEx.Message))
         Catch SqlEx As SqlClient.SqlException
-            If Transactional = "Y" Then tranORA.Rollback()
+            RollBackExecution()
             Throw (New System.Exception(SqlEx.Message))
         Catch ex As System.Exception
-            If Transactional = "Y" Then tranORA.Rollback()
+            RollBackExecution()
             Throw (New System.Exception(ex.Message))
         End Try
     End Function
@@ -389,7 +390,7 @@ Public Class DBOraFactory
                 Next
             End If
             If Request.Transactional = True Then
-                tranORA = cnn.BeginTransaction
+                tranORA = Command.Connection.BeginTransaction
                 Command.Transaction = tranORA
             End If
             'Call Execute
@@ -397,10 +398,12 @@ Public Class DBOraFactory
                 Dim Objreader As OracleClient.OracleDataReader = Command.ExecuteReader
                 Objreader.Read()
                 OraScalar.ReturnedScalar = Objreader.GetValue(0)
+                Objreader.Close()
             ElseIf DbType = 2 Then
                 Dim Objreader As SqlClient.SqlDataReader = Command.ExecuteReader
                 Objreader.Read()
                 OraScalar.ReturnedScalar = Objreader.GetValue(0)
+                Objreader.Close()
             End If
             If Request.Transactional = True Then tranORA.Commit()
             Return OraScalar
@@ -425,6 +428,7 @@ Public Class DBOraFactory
         ' Like CommitExecution, this acts only when the shared flag is "Y".
         If Transactional = "Y" Then
             tranORA.Rollback()
+            Transactional = "N"
         End If
         ' Only the base finalizer runs here; connections and the shared transaction reference stay
         ' as they are.

@@ -134,7 +134,7 @@ Public Module Security
                     " and NetId = " & iMod & " and UserID = '" & Replace(Gv_Usr_Id, "'", "''") & "'"
 
         ElseIf DbType = 1 Then
-            Mysql = " Select access_O   from module a , s_userdet b " & _
+            Mysql = " Select ACCESS_0   from module a , s_userdet b " & _
                     " Where a.modcd = b.modcd And a.submodcd = b.submodcd " & _
                     " and NetId = " & iMod & " and UserID = '" & Replace(Gv_Usr_Id, "'", "''") & "'"
         End If
@@ -409,6 +409,8 @@ Public Module Security
                 If dr.item("access") = 0 Then
                     MsgBox("Module You Have Selected Is Not Active At The Movement , Please Contact Your System Administrator !!", _
                            MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Help ")
+                    F2Help.CloseDataReader(dr)
+                    F2Help.CloseDataReader(drE)
                     Exit Sub
                 End If
 
@@ -419,10 +421,11 @@ Public Module Security
             End If
             F2Help.CloseDataReader(dr)
             If SrNo = 0 Then
+                F2Help.CloseDataReader(drE)
                 Exit Sub
             End If
             configFile = drE.item("path") & "\" & drE.item("tablename")
-            If drE.item("path") & "\" & drE.item("tablename") <> "" Then
+            If drE.item("path") & drE.item("tablename") <> "" Then
 
                 Command = Shell("" & drE.item("path") & "\" & drE.item("tablename") & " " & sReg & v_Output, vbNormalFocus, Wait)
 
@@ -433,6 +436,7 @@ Public Module Security
         Else
             MsgBox("Module You Have Selected Is Not Active At The Movement , Please Contact Your System Administrator !!", _
                      MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Help ")
+            F2Help.CloseDataReader(drE)
             Exit Sub
         End If
         ' close connection

@@ -28,6 +28,7 @@ Public Class clsCon
             ' Only the first line is read, so the file must hold the whole Base64 ciphertext on one
             ' line.
             Dim encoded As String = objread.ReadLine()
+            objread.Close()
             ' consql is shared, and every OpenDatabase call overwrites it. CrystalConnect
             ' therefore returns the string of the module opened most recently.
             consql = objmyAES.Decrypt(encoded)
@@ -83,6 +84,7 @@ Public Class clsCon
         If objFile.Exists Then
             Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksHospital.sys")
             encoded = objread.ReadLine()
+            objread.Close()
             consql = objmyAES.Decrypt(encoded)
         Else
             MsgBox("CareWorksHospital.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
@@ -117,6 +119,7 @@ Public Class clsCon
         If objFile.Exists Then
             Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksPharma.sys")
             encoded = objread.ReadLine()
+            objread.Close()
             consql = objmyAES.Decrypt(encoded)
         Else
             MsgBox("CareWorksPharma.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
@@ -151,6 +154,7 @@ Public Class clsCon
         If objFile.Exists Then
             Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksFA.sys")
             encoded = objread.ReadLine()
+            objread.Close()
             consql = objmyAES.Decrypt(encoded)
         Else
             MsgBox("CareWorksFA.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
@@ -184,6 +188,7 @@ Public Class clsCon
         If objFile.Exists Then
             Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksPayroll.sys")
             encoded = objread.ReadLine()
+            objread.Close()
             consql = objmyAES.Decrypt(encoded)
         Else
             MsgBox("CareWorksPayroll.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
@@ -217,6 +222,7 @@ Public Class clsCon
         If objFile.Exists Then
             Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksLIS.sys")
             encoded = objread.ReadLine()
+            objread.Close()
             consql = objmyAES.Decrypt(encoded)
         Else
             MsgBox("CareWorksLIS.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)

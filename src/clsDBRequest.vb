@@ -259,7 +259,7 @@ Public Class colDBRequest
     ''' </summary>
     Public Overloads Overrides Function Add(ByVal value As Object) As Integer
         If TypeOf (value) Is DBRequest Then
-            MyBase.Add(value)
+            Return MyBase.Add(value)
         Else
             Throw New Exception("Invalid Object Cast")
         End If

@@ -15,9 +15,6 @@ Public Module Database
     End Function
 
     Public Sub WriteSys(ByVal name As String, ByVal plain As String)
-        ' clsCon leaves its readers of the .sys files to the garbage collector.
-        GC.Collect()
-        GC.WaitForPendingFinalizers()
         File.WriteAllText(Path.Combine(Application.StartupPath, name), New Rijndael().Encrypt(plain) & vbCrLf)
     End Sub
 
@@ -33,7 +30,6 @@ Public Module Database
             WriteSys("CareWorksLIS.sys", ConnectionString("lis"))
             Reopen()
         End If
-        DBOraFactory.m_bTransactional = ""
     End Sub
 
     Public Sub Reopen()

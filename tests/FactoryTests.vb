@@ -19,10 +19,13 @@ Public Class FactoryTests
         factory.BeginExecution("Y")
         factory.ExecuteNonQuery(Request("insert into cd_dcd values (80, 1, 'kept')"))
         factory.CommitExecution()
+        factory.BeginExecution("N")
+        factory.ExecuteNonQuery(Request("insert into cd_dcd values (80, 3, 'plain')"))
+        factory.CommitExecution()
         factory.BeginExecution("Y")
         factory.ExecuteNonQuery(Request("insert into cd_dcd values (80, 2, 'undone')"))
         factory.RollBackExecution()
-        Assert.Equal("1", GetFieldValue("select count(*) from cd_dcd where typ = 80"))
+        Assert.Equal("2", GetFieldValue("select count(*) from cd_dcd where typ = 80"))
         Assert.Equal("kept", GetDcd("dcd", "cd_dcd", "typ = 80"))
     End Sub
 
@@ -63,7 +66,10 @@ Public Class FactoryTests
         Assert.Equal("Male", factory.ExecuteScalar(scalar).ReturnedScalar)
         scalar.Transactional = True
         Assert.Equal("Male", factory.ExecuteScalar(scalar).ReturnedScalar)
+        Assert.Equal("Male", factory.ExecuteScalar(scalar, Databases.Pharma).ReturnedScalar)
         Assert.Null(scalar.Exception)
+        Dim requests As New colDBRequest
+        Assert.Equal({0, 1}, {requests.Add(req), requests.Add(scalar)})
 
         Dim reader As DBDataReader = factory.ExecuteDataReader(Request("select codedesc from codedtl where grpcode = 'SEX' order by code"))
         Assert.True(reader.ReturnedDataReader.Read())
@@ -83,6 +89,9 @@ Public Class FactoryTests
         Assert.NotNull(missing.Exception)
         Dim ex = Assert.Throws(Of Exception)(Function() factory.ExecuteDataReader(Request("select nosuchcolumn from codedtl")))
         Assert.Contains("nosuchcolumn", ex.Message)
+        factory.BeginExecution("Y")
+        Assert.Throws(Of Exception)(Function() factory.ExecuteDataSet(Request("select nosuchcolumn from codedtl")))
+        factory.RollBackExecution()
         Dim boxes = Dialogs.Answer(Sub() F2Help.CommandExecute("insert into nosuchtable values (1)", "txt"))
         Assert.Contains("nosuchtable", boxes.Single().Text)
         Assert.Empty(Dialogs.Answer(Sub() F2Help.CommandExecute("insert into cd_dcd values (82, 1, 'kept')", "txt")))
