@@ -62,12 +62,12 @@ Public Class DBOraFactory
         Dim Command, parameter As Object
         Dim Param As DBRequest.Parameter
         Dim OraDataReader As New DBOraDataReader
-        ' 1 selects OracleClient and 2 selects SqlClient. Any other DbType leaves Command as
-        ' Nothing, so the first late-bound call on it fails.
-        If DbType = 1 Then
+        ' eOracle selects OracleClient and eSqlServer selects SqlClient. Any other DbType leaves
+        ' Command as Nothing, so the first late-bound call on it fails.
+        If DbType = DatabaseType.eOracle Then
             Command = New OracleClient.OracleCommand
             parameter = New OracleClient.OracleParameter
-        ElseIf DbType = 2 Then
+        ElseIf DbType = DatabaseType.eSqlServer Then
             Command = New SqlClient.SqlCommand
             parameter = New SqlClient.SqlParameter
         End If
@@ -108,11 +108,11 @@ Public Class DBOraFactory
     End Function
     Public Overrides Function ExecuteDataSet(ByRef Request As DBRequest, Optional ByVal ForDB As GeneralModule.Databases = GeneralModule.Databases.Hospital) As DBDataSet
         Dim Command, parameter, DataAdaptor As Object
-        If DbType = 1 Then
+        If DbType = DatabaseType.eOracle Then
             Command = New OracleClient.OracleCommand
             parameter = New OracleClient.OracleParameter
             DataAdaptor = New OracleClient.OracleDataAdapter
-        ElseIf DbType = 2 Then
+        ElseIf DbType = DatabaseType.eSqlServer Then
             Command = New SqlClient.SqlCommand
             parameter = New SqlClient.SqlParameter
             DataAdaptor = New SqlClient.SqlDataAdapter
@@ -133,7 +133,7 @@ Public Class DBOraFactory
             ElseIf ForDB = GeneralModule.Databases.LIS Then
                 Command.Connection = cnnLIS
             End If
-            If DbType = 2 Then
+            If DbType = DatabaseType.eSqlServer Then
                 ' SQL Server has no packages, so a name like "PKGBILL.SAVE" is sent as
                 ' "PKGBILL_SAVE". Only the first two dot parts are used ("PKGA.B.C" becomes
                 ' "PKGA_B"). The "PKG" check is case-sensitive, and a name starting with "PKG" but
@@ -155,17 +155,17 @@ Public Class DBOraFactory
                     ' Output parameters are declared by type and size because no value is sent.
                     ' On Oracle, cursor outputs supply the result sets that Fill reads.
                     If Param.ParamDirection = ParameterDirection.Output Then
-                        If DbType = 1 Then
+                        If DbType = DatabaseType.eOracle Then
                             parameter = Command.Parameters.Add(Param.ParamName, Param.ParamType, Param.ParamSize)
                             parameter.Direction = ParameterDirection.Output
-                        ElseIf DbType = 2 Then
+                        ElseIf DbType = DatabaseType.eSqlServer Then
                             parameter = Command.Parameters.Add("@" & Param.ParamName, Param.ParamType, Param.ParamSize)
                             parameter.Direction = ParameterDirection.Output
                         End If
                     Else
-                        If DbType = 1 Then
+                        If DbType = DatabaseType.eOracle Then
                             parameter = Command.Parameters.Add(Param.ParamName, Param.ParamValue)
-                        ElseIf DbType = 2 Then
+                        ElseIf DbType = DatabaseType.eSqlServer Then
                             ' Values whose text equals one of these forms are sent as DBNull. The
                             ' match is on ToString, so it depends on the value's type and the
                             ' current culture, and other spellings of the same date pass through.
@@ -188,11 +188,11 @@ Public Class DBOraFactory
             If Transactional = "Y" Then
                 Command.Transaction = tranORA
             End If
-            If DbType = 1 Then
+            If DbType = DatabaseType.eOracle Then
                 ' The adapter is rebuilt around the configured Command. The one created above
                 ' carries no command.
                 DataAdaptor = New OracleClient.OracleDataAdapter(Command)
-            ElseIf DbType = 2 Then
+            ElseIf DbType = DatabaseType.eSqlServer Then
                 DataAdaptor = New SqlClient.SqlDataAdapter(Command)
             End If
             'Call Execute
@@ -201,14 +201,14 @@ Public Class DBOraFactory
             ' read into the DataSet by Fill.
             If Request.Parameters.Count > 0 Then
                 For Each Param In Request.Parameters
-                    If DbType = 1 Then
+                    If DbType = DatabaseType.eOracle Then
                         If Param.ParamDirection = ParameterDirection.Output And (Not Param.ParamType = DBRequest.DtType.Cursor) Then
                             ParamOut = New DBRequest.Parameter
                             ParamOut.ParamName = Param.ParamName
                             ParamOut.ParamValue = Command.Parameters(Param.ParamName).Value
                             requestOut.Parameters.Add(ParamOut, Nothing, Nothing, Nothing)
                         End If
-                    ElseIf DbType = 2 Then
+                    ElseIf DbType = DatabaseType.eSqlServer Then
                         If Param.ParamDirection = ParameterDirection.Output And (Not Param.ParamType = DBRequest.DtType.Cursor) Then
                             ParamOut = New DBRequest.Parameter
                             ParamOut.ParamName = Param.ParamName
@@ -244,10 +244,10 @@ Public Class DBOraFactory
         Dim Param As DBRequest.Parameter
         Dim ParamOut As New DBRequest.Parameter
         Dim requestOut As DBRequest = New DBRequest
-        If DbType = 1 Then
+        If DbType = DatabaseType.eOracle Then
             Command = New OracleClient.OracleCommand
             parameter = New OracleClient.OracleParameter
-        ElseIf DbType = 2 Then
+        ElseIf DbType = DatabaseType.eSqlServer Then
             Command = New SqlClient.SqlCommand
             parameter = New SqlClient.SqlParameter
         End If
@@ -263,21 +263,21 @@ Public Class DBOraFactory
             Command.Connection = cnnLIS
         End If
         Dim aSplit() As String
-        If DbType = 2 Then
+        If DbType = DatabaseType.eSqlServer Then
             aSplit = Split(Request.Command, ".")
             If Mid(aSplit(0), 1, 3) = "PKG" Then
                 Command.CommandText = aSplit(0) & "_" & aSplit(1)
             Else
                 Command.CommandText = Request.Command
             End If
-        ElseIf DbType = 1 Then
+        ElseIf DbType = DatabaseType.eOracle Then
             Command.CommandText = Request.Command
         End If
         Command.CommandType = Request.CommandType
         Command.CommandTimeout = Request.CommandTimeout
         If Request.Parameters.Count > 0 Then
             For Each Param In Request.Parameters
-                If DbType = 2 Then
+                If DbType = DatabaseType.eSqlServer Then
                     If Param.ParamDirection = ParameterDirection.Output Then
                         If (Param.ParamType = DBRequest.DtType.Character) Then
                             Param.ParamType = DBRequest.DtType.Character
@@ -308,7 +308,7 @@ Public Class DBOraFactory
                             End If
                         End If
                     End If
-                ElseIf DbType = 1 Then
+                ElseIf DbType = DatabaseType.eOracle Then
                     If Param.ParamDirection = ParameterDirection.Output Then
                         parameter = Command.Parameters.Add(Param.ParamName, Param.ParamType, Param.ParamSize)
                         parameter.Direction = ParameterDirection.Output
@@ -331,7 +331,7 @@ Public Class DBOraFactory
         requestOut.AffectedRecords = Request.AffectedRecords
         If Request.Parameters.Count > 0 Then
             For Each Param In Request.Parameters
-                If DbType = 2 Then
+                If DbType = DatabaseType.eSqlServer Then
                     If Param.ParamDirection = ParameterDirection.Output And (Not Param.ParamType = DBRequest.DtType.Cursor) Then
                         ' A fresh Parameter for each output, so every added entry keeps its own
                         ' name and value.
@@ -340,7 +340,7 @@ Public Class DBOraFactory
                         ParamOut.ParamValue = Command.Parameters.Item("@" & Param.ParamName).Value
                         requestOut.Parameters.Add(ParamOut, Nothing, Nothing, Nothing)
                     End If
-                ElseIf DbType = 1 Then
+                ElseIf DbType = DatabaseType.eOracle Then
                     If Param.ParamDirection = ParameterDirection.Output And (Not Param.ParamType = DBRequest.DtType.Cursor) Then
                         ParamOut = New DBRequest.Parameter
                         ParamOut.ParamName = Param.ParamName
@@ -364,10 +364,10 @@ Public Class DBOraFactory
         Dim Command, parameter As Object
         Try
             Dim Param As DBRequest.Parameter
-            If DbType = 1 Then
+            If DbType = DatabaseType.eOracle Then
                 Command = New OracleClient.OracleCommand
                 parameter = New OracleClient.OracleParameter
-            ElseIf DbType = 2 Then
+            ElseIf DbType = DatabaseType.eSqlServer Then
                 Command = New SqlClient.SqlCommand
                 parameter = New SqlClient.SqlParameter
             End If
@@ -394,12 +394,12 @@ Public Class DBOraFactory
                 Command.Transaction = tranORA
             End If
             'Call Execute
-            If DbType = 1 Then
+            If DbType = DatabaseType.eOracle Then
                 Dim Objreader As OracleClient.OracleDataReader = Command.ExecuteReader
                 Objreader.Read()
                 OraScalar.ReturnedScalar = Objreader.GetValue(0)
                 Objreader.Close()
-            ElseIf DbType = 2 Then
+            ElseIf DbType = DatabaseType.eSqlServer Then
                 Dim Objreader As SqlClient.SqlDataReader = Command.ExecuteReader
                 Objreader.Read()
                 OraScalar.ReturnedScalar = Objreader.GetValue(0)

@@ -85,7 +85,7 @@ Public Module GeneralModule
     Public Sub hspname(ByRef gv_ctrlname3 As Label, ByRef frm As Object)
         Dim ds As New DataSet
         Mysql = "SELECT hsp_lng_nm, ISNULL(HspGSTRegNo,'') HspGSTRegNo FROM Hospital..instal"
-        ds = New DataSet : ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 gv_ctrlname3.Text = ds.Tables(0).Rows(i).Item("hsp_lng_nm")
@@ -94,7 +94,7 @@ Public Module GeneralModule
         End If
 
         Mysql = "SELECT  * FROM netid WHERE srno = 1051"
-        ds = New DataSet : ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 frm.Image7.Image = Image.FromFile(ds.Tables(0).Rows(i).Item("path") & "\" & (ds.Tables(0).Rows(i).Item("tablename")))
@@ -102,7 +102,7 @@ Public Module GeneralModule
         End If
 
         Mysql = "SELECT  * FROM netid WHERE srno = 1052"
-        ds = New DataSet : ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 frm.Image6.Image = Image.FromFile(ds.Tables(0).Rows(i).Item("path") & "\" & (ds.Tables(0).Rows(i).Item("tablename")))
@@ -202,7 +202,7 @@ Public Module GeneralModule
             Mysql = "select convert(char,getdate(),103)"
         End If
         Dim ds As New DataSet
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then mv_sysdate = IIf(IsDBNull(ds.Tables(0).Rows(0).Item(0)) = False, ds.Tables(0).Rows(0).Item(0), "01/01/0001")
         ds.Dispose()
 
@@ -216,7 +216,7 @@ Public Module GeneralModule
             Mysql = "select convert(char,getdate(),108)"
         End If
         Dim ds As New DataSet
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then strTime = IIf(IsDBNull(ds.Tables(0).Rows(0).Item(0)) = False, ds.Tables(0).Rows(0).Item(0), "00:00")
         Return strTime
     End Function
@@ -492,7 +492,7 @@ ExitGetYMD:
         Mysql = "Select PATH,TABLENAME from hospital..netid where srno =6001"
         Dim ds As New DataSet
         Dim ret As Object
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For iCnt As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 ret = Shell(ds.Tables(0).Rows(iCnt).Item("PATH") & "\" & ds.Tables(0).Rows(iCnt).Item("TABLENAME"), AppWinStyle.NormalFocus)
@@ -505,7 +505,7 @@ ExitGetYMD:
     Public Function GetFieldValue(ByRef strQuery As String) As String
         GetFieldValue = ""
         Dim ds As New DataSet
-        ds = GetDataset(strQuery, 0)
+        ds = GetDataset(strQuery, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 GetFieldValue = IIf(IsDBNull(ds.Tables(0).Rows(i).Item(0)) = True, "", ds.Tables(0).Rows(i).Item(0))
@@ -516,7 +516,7 @@ ExitGetYMD:
     Public Function GetRevDate() As Date
         Mysql = "Select rev_dt from Hsp_in_dt"
         Dim ds As New DataSet
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 RevDate = ds.Tables(0).Rows(i).Item(0)
@@ -528,7 +528,7 @@ ExitGetYMD:
     Public Sub GetDateFormat()
         Mysql = "Select DateFormat from hospital..Instal"
         Dim ds As New DataSet
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 strDateFormat = ds.Tables(0).Rows(i).Item("DateFormat") & ""
@@ -546,7 +546,7 @@ ExitGetYMD:
         setHospScheme = 0
         Mysql = "SELECT DATA1 FROM hospital..RULEMST WHERE RULEID = 12"
         Dim ds As New DataSet
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 setHospScheme = IIf(IsDBNull(ds.Tables(0).Rows(i).Item("data1")), 0, ds.Tables(0).Rows(i).Item("data1"))
@@ -560,7 +560,7 @@ ExitGetYMD:
         GetDcd = ""
         Mysql = " Select CODEDESC from hospital..codedtl where GRPCODE = '" & Replace(Typ, "'", "''") & "' and CODE='" & Replace(cd, "'", "''") & "'"
         Dim ds As New DataSet
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 GetDcd = ds.Tables(0).Rows(i).Item("CODEDESC")
@@ -588,7 +588,7 @@ ExitGetYMD:
         'This Function Take 1) String Field Name 2) Table Name 3 ) Where Condition 
         Mysql = "Select " & sDcdFieldName & " from  " & sTable & " Where " & sWhere
         Dim ds As New DataSet
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 GetDcd1 = ds.Tables(0).Rows(i).Item(0)
@@ -622,7 +622,7 @@ ExitGetYMD:
     Public Function Cd_DCDValue(ByVal lngType As Long, ByVal intCd As Integer) As String
         Dim ds As New DataSet
         Mysql = "Select Dcd from Cd_Dcd where Typ = " & lngType & " and Cd = " & intCd
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 Cd_DCDValue = ds.Tables(0).Rows(i).Item("Dcd")
@@ -642,7 +642,7 @@ ExitGetYMD:
         Dim Ds As New DataSet
 
         Mysql = "SELECT rev_dt,sys_lck FROM hospital.dbo.HSP_IN_DT"
-        Ds = GetDataset(Mysql, 0)
+        Ds = GetDataset(Mysql, Databases.Hospital)
         If Ds.Tables(0).Rows.Count > 0 Then
             For lvCnt As Integer = 0 To Ds.Tables(0).Rows.Count - 1
                 If Ds.Tables(0).Rows(lvCnt).Item("sys_lck") = "0" Then
@@ -919,7 +919,7 @@ ExitGetYMD:
     Public Function CutOffDateCheck(Optional ByVal PoDateCheck As Boolean = False) As String
         Dim ds As New DataSet
         Mysql = "Select data1 from hospital..Rulemst where ruleid = 56 and detflag='Y'"
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 strCutOffDt = CStr(ds.Tables(0).Rows(i).Item("data1"))
@@ -943,7 +943,7 @@ ExitGetYMD:
         Dim i, j As Integer
         UsrID = GetSetting("SS-CareWorks", "Main", "UserId", "")
         Mysql = "select csh_dept_cd,wing_cd ,vch_chrg_cd,ptn_cls_cd from hospital..var_def where usr_id = '" & Replace(UsrID, "'", "''") & "'"
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i = 0 To ds.Tables(0).Rows.Count - 1
                 For j = 0 To CashDept.Items.Count - 1
@@ -973,7 +973,7 @@ ExitGetYMD:
         Dim i As Integer
         UsrID = GetSetting("SS-CareWorks", "Main", "UserId", "")
         Mysql = "select csh_dept_cd,wing_cd ,vch_chrg_cd from hospital..var_def where usr_id = '" & Replace(UsrID, "'", "''") & "'"
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i = 0 To ds.Tables(0).Rows.Count - 1
                 CashDept.Text = ds.Tables(0).Rows(i).Item("csh_dept_cd")
@@ -993,7 +993,7 @@ ExitGetYMD:
                 strSQL = "select (dcd + ' '  + ptn_lst_nm + ' ' + ptn_frst_nm + ' ' + ptn_mid_nm) PtnName   from hospital..ptn_mst1 , hospital..ip_ptn_vst , hospital..cd_dcd where  ptn_mst1.ttl_cd = cd_dcd.cd And Typ = 3 And ip_ptn_vst.ptn_no = ptn_mst1.ptn_no  and ip_ptn_vst.ip_no = " & Val(ptnno.Text)
         End Select
         If strSQL <> "" Then
-            ds = GetDataset(strSQL, 0)
+            ds = GetDataset(strSQL, Databases.Hospital)
             If ds.Tables(0).Rows.Count > 0 Then
                 For i = 0 To ds.Tables(0).Rows.Count - 1
                     DisplayPtnName = ds.Tables(0).Rows(i).Item("ptnname")
@@ -1033,7 +1033,7 @@ ExitGetYMD:
         End Select
         Mysql &= " and ord_status <> 5"
 
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             Lst.Items.Clear()
             For iCnt As Integer = 0 To ds.Tables(0).Rows.Count - 1
@@ -1069,7 +1069,7 @@ ExitGetYMD:
         End Select
         Mysql &= " and ord_status <> 5"
 
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For iCnt As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 Nstnumber = ds.Tables(0).Rows(iCnt).Item("Req_no")
@@ -1097,7 +1097,7 @@ ExitGetYMD:
         Dim ds As New DataSet, i As Integer
 
         Mysql = "SELECT * FROM Fa_Ac_main..acmaindivs"
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i = 0 To ds.Tables(0).Rows.Count - 1
                 TxtDiv.Text = ds.Tables(0).Rows(i).Item("ACmnDivtag")
@@ -1106,7 +1106,7 @@ ExitGetYMD:
         End If
         ds.Dispose()
         Mysql = "SELECT * FROM fa_Ac_main..acmainLocs"
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i = 0 To ds.Tables(0).Rows.Count - 1
                 TxtLoc.Text = ds.Tables(0).Rows(i).Item("ACmnlstag")
@@ -1137,7 +1137,7 @@ ExitGetYMD:
                     "and b.typ = 3 " & _
                     "and a.athrty_cd = " & PtnDocNo
         End Select
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 GetName = ds.Tables(0).Rows(i).Item("FullName")
@@ -1159,7 +1159,7 @@ ExitGetYMD:
         Dim ds As New DataSet, i As Integer
 
         Mysql = "SELECT ACmnDivnum,ACmnlsnum FROM Pharma..Str_mst where str_cd =" & Val(str_cd)
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i = 0 To ds.Tables(0).Rows.Count - 1
                 strStrDiv = ds.Tables(0).Rows(i).Item("ACmnDivnum")
@@ -1180,7 +1180,7 @@ ExitGetYMD:
         Else
             Mysql = "select GetDate()"
         End If
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 GetServerDateTime = ds.Tables(0).Rows(i).Item(0)
@@ -1215,7 +1215,7 @@ ExitGetYMD:
     Public Sub NstChrg(ByVal IpNo As Long, ByVal ReqNo As Long, ByVal Lst As ListBox)
         Dim ds As New DataSet, i As Integer
         Mysql = "select Distinct a.Chrg_CD, b.Chrg_dcd from hospital..nst_tst_ord_det a, hospital..chrg_mst b where a.ip_no = " & Val(IpNo) & " and req_no = " & Val(ReqNo) & "  and a.chrg_CD = b.chrg_CD and ord_status <> 5 "
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i = 0 To ds.Tables(0).Rows.Count - 1
                 Lst.Items.Add(ds.Tables(0).Rows(i).Item("Chrg_dcd"))
@@ -1234,7 +1234,7 @@ ExitGetYMD:
                 " Where Ip_No = " & Val(Ip_No) & " And a.Chrg_cd = " & Val(chrg_cd) & " And req_no = " & Val(ReqNo) & _
                 " and tst_code = srv_Cd and a.chrg_CD = b.chrg_cd and ord_status <> 5"
 
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
 
         If ds.Tables(0).Rows.Count > 0 Then
             For i = 0 To ds.Tables(0).Rows.Count - 1
@@ -1292,7 +1292,7 @@ Err_Line:
                 Exit Sub
         End Select
 
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i = 0 To ds.Tables(0).Rows.Count - 1
                 SelectedText = ds.Tables(0).Rows(i).Item("dcd")
@@ -1497,7 +1497,7 @@ Err_Line:
         Dim ds As New DataSet
         Mysql = "select * from Hospital..CurrencySetupMst"
         'Return valu Curr_Code,Symbol,CurrName,CurrConversion,DecimalName,Detflag 
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For iCnt As Int32 = 0 To ds.Tables(0).Rows.Count - 1
                 Dim Str As String = ds.Tables(0).Rows(iCnt).Item("Symbol") & "/" & ds.Tables(0).Rows(iCnt).Item("CurrName") & "/" & ds.Tables(0).Rows(iCnt).Item("CurrConversion") & "/" & ds.Tables(0).Rows(iCnt).Item("DecimalName")
@@ -1511,7 +1511,7 @@ Err_Line:
         Dim Str As String = ""
         Mysql = "select * from Hospital..CurrencySetupMst WHERE Curr_Code = " & CurrencyCode & ""
         'Return valu Curr_Code,Symbol,CurrName,CurrConversion,DecimalName,Detflag 
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For iCnt = 0 To ds.Tables(0).Rows.Count - 1
                 Str = ds.Tables(0).Rows(iCnt).Item("Symbol") & "/" & ds.Tables(0).Rows(iCnt).Item("CurrName") & "/" & ds.Tables(0).Rows(iCnt).Item("CurrConversion") & "/" & ds.Tables(0).Rows(iCnt).Item("DecimalName")
@@ -1595,7 +1595,7 @@ Err_Line:
     Public Function cheStlmt(ByVal lvUsrID As String, ByRef objCash As RadioButton, ByRef objChq As RadioButton, Optional ByRef objcard As RadioButton = Nothing) As Object
         Mysql = "select cash_flg,chq_flg, card_flg from hospital..var_def where upper(usr_id) = '" & UCase(Replace(lvUsrID, "'", "''")) & "'"
         Dim ds As New DataSet
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 If ds.Tables(0).Rows(i).Item("cash_flg") = "Y" Then
@@ -1650,7 +1650,7 @@ Err_Line:
 
         Dim ds As New DataSet
         Mysql = "select dcd from cd_Dcd where typ = " & Val(gv_mtype) & " and cd = " & Val(gv_mcode) & IIf(Trim(OrderBy) = "", "", " order by " & OrderBy)
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 gv_ctrlname.Text = ds.Tables(0).Rows(i).Item("dcd")
@@ -1683,7 +1683,7 @@ Err_Line:
     Public Sub ptn_no_disp(ByRef gv_ctrl As Label)
         Dim ds As New DataSet
         Mysql = "SELECT ISNULL(disp_ptn_no,'Ptn. No.') disp_ptn_no FROM instal"
-        ds = GetDataset(Mysql, 0)
+        ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
                 gv_ctrl.Text = ds.Tables(0).Rows(i).Item("disp_ptn_no")
@@ -1720,7 +1720,7 @@ Err_Line:
                       " where(b.netid = " & Val(NetID) & ")"
 
             If NetID > 0 Then
-                errorLog = GetDataReaderObj(strQuery, 0)
+                errorLog = GetDataReaderObj(strQuery, Databases.Hospital)
 
                 If errorLog.hasrows = True Then
                     errorLog.read()

@@ -128,12 +128,12 @@ Public Module Security
     Public Function GetAccess(ByRef iMod As Integer) As Boolean
         Dim dsSec As New DataSet
 
-        If DbType = 2 Then
+        If DbType = DatabaseType.eSqlServer Then
             Mysql = " Select [access]   from module a , s_userdet b " & _
                     " Where a.modcd = b.modcd And a.submodcd = b.submodcd " & _
                     " and NetId = " & iMod & " and UserID = '" & Replace(Gv_Usr_Id, "'", "''") & "'"
 
-        ElseIf DbType = 1 Then
+        ElseIf DbType = DatabaseType.eOracle Then
             Mysql = " Select ACCESS_0   from module a , s_userdet b " & _
                     " Where a.modcd = b.modcd And a.submodcd = b.submodcd " & _
                     " and NetId = " & iMod & " and UserID = '" & Replace(Gv_Usr_Id, "'", "''") & "'"
@@ -187,7 +187,7 @@ Public Module Security
 
         Dim lv_Mysql As String
 
-        If DbType = 2 Then
+        If DbType = DatabaseType.eSqlServer Then
             lv_Mysql = " SELECT ACCESS, [SAVE], [DELETE], [PRINT]  "
             lv_Mysql = lv_Mysql & "  FROM MODULE a, S_USERDET b "
             lv_Mysql = lv_Mysql & " WHERE a.modcd = b.modcd "
