@@ -245,7 +245,7 @@ Public Module GeneralModule
     Public Function cheDate(ByRef txtDate As Object) As Boolean
         If Trim(txtDate.Text) <> "" Then
             If Not (IsDate(txtDate.Text)) Then
-                MsgBox("Invalid date", 64, GV_PRODUCTNAME)
+                MsgBox("Invalid date", MsgBoxStyle.Information, GV_PRODUCTNAME)
                 txtDate.Text = ""
                 txtDate.Focus()
             Else
@@ -706,7 +706,7 @@ ExitGetYMD:
 
     Public Function ExitProc(ByVal Caption As String, Optional ByVal FAchk As Boolean = False) As Boolean
 
-        If MsgBox("Do you want to exit?", CType(4 + 32, MsgBoxStyle), GV_PRODUCTNAME) = 6 Then
+        If MsgBox("Do you want to exit?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, GV_PRODUCTNAME) = MsgBoxResult.Yes Then
             ExitProc = True
         Else
             ExitProc = False
@@ -715,7 +715,7 @@ ExitGetYMD:
     End Function
     Public Function ExitFormProc(ByVal Caption As String, ByVal frm As Form) As Boolean
 
-        If MsgBox("Do you want to exit?", CType(4 + 32, MsgBoxStyle), GV_PRODUCTNAME) = 6 Then
+        If MsgBox("Do you want to exit?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, GV_PRODUCTNAME) = MsgBoxResult.Yes Then
             ExitFormProc = True
         Else
             ExitFormProc = False
@@ -1026,9 +1026,9 @@ ExitGetYMD:
                 " a.req_no <> 0 and d.ptn_no = b.ptn_no "
 
         Select Case Typ
-            Case 1
+            Case ConstChargeWise
                 Mysql &= " and chrg_cd= " & Filter1
-            Case 2
+            Case ConstPatientWise
                 Mysql &= " and a.ip_no = " & Filter1
         End Select
         Mysql &= " and ord_status <> 5"
@@ -1062,9 +1062,9 @@ ExitGetYMD:
 
 
         Select Case Typ
-            Case 1
+            Case ConstChargeWise
                 Mysql &= " and chrg_cd= " & Filter1
-            Case 2
+            Case ConstPatientWise
                 Mysql &= " and a.ip_no = " & Filter1
         End Select
         Mysql &= " and ord_status <> 5"
@@ -1118,11 +1118,11 @@ ExitGetYMD:
     Public Function GetName(ByVal FilterType As Integer, ByVal PtnDocNo As Long, Optional ByVal PatientType As String = "") As String
         Dim ds As New DataSet
         Select Case FilterType
-            Case 1
+            Case ConstDocName
                 Mysql = "Select (b.dcd + ' ' + doc_lst_nm + ' ' + doc_frst_nm + ' ' + doc_mid_nm) as FullName from hospital..doc_mst a , hospital..cd_Dcd b " & _
                                      "where a.ttl_cd = b.cd and b.typ = 3 and Doc_cd = " & PtnDocNo
 
-            Case 2
+            Case ConstPtnName
                 If PatientType = "I" Then
                     Mysql = "select  (b.dcd + ' ' + ptn_lst_nm + ' ' + ptn_frst_nm + ' ' + ptn_mid_nm) as FullName from hospital..Ptn_Mst1 a, hospital..cd_Dcd b , hospital..ip_ptn_vst c where " & _
                        "a.ttl_cd = b.cd and b.typ = 3 and c.ptn_no = a.ptn_no and c.ip_no = " & PtnDocNo
@@ -1130,7 +1130,7 @@ ExitGetYMD:
                     Mysql = "select  (b.dcd + ' ' + ptn_lst_nm + ' ' + ptn_frst_nm + ' ' + ptn_mid_nm) as FullName from hospital..Ptn_Mst1 a, hospital..cd_Dcd b where " & _
                             "a.ttl_cd = b.cd and b.typ = 3 and ptn_no = " & PtnDocNo
                 End If
-            Case 3
+            Case ConstAuthority
                 Mysql = "select (b.Dcd + ' ' + athrty_lst_nm + ' ' + athrty_frst_nm + ' ' + athrty_mid_nm) as FullName " & _
                     " from hospital..athrty_mst a, hospital..cd_dcd b " & _
                     " where a.athrty_ttl_cd = b.cd " & _
@@ -1585,7 +1585,7 @@ Err_Line:
 
         If (IsDate(Frmdt)) And (IsDate(Todt)) Then
             If Frmdt > Todt Then
-                MsgBox("From Date Can Not Be Greater Than To Date", 64, GV_PRODUCTNAME)
+                MsgBox("From Date Can Not Be Greater Than To Date", MsgBoxStyle.Information, GV_PRODUCTNAME)
                 ValidateFromToDate = False
                 Exit Function
             End If
@@ -1670,7 +1670,7 @@ Err_Line:
     End Sub
     Public Sub setyourfocus(ByRef gv_control As Control, ByRef gv_keyno As Short, ByRef gv_control1 As Control)
 
-        If gv_keyno = 13 Then
+        If gv_keyno = Keys.Enter Then
             If gv_control.Enabled = True Then
                 gv_control.Focus()
             Else
@@ -1738,7 +1738,7 @@ Err_Line:
             MsgBox(Exc.Message, MsgBoxStyle.Critical, GV_PRODUCTNAME)
 
         Catch ex As Exception
-            MsgBox(ex.Message, 16, "Error at Posting error.")
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Error at Posting error.")
             Exit Sub
         End Try
 

@@ -283,11 +283,11 @@ Public Module Security
             lvprint = GetSetting("SS-CareWorks", Gv_Usr_Id, "print", "")
 
             Select Case Typ
-                Case 2
+                Case conDelete
                     cmdcommand.Enabled = lvdelete
-                Case 1
+                Case conSave
                     cmdcommand.Enabled = lvsave
-                Case 3
+                Case conPrint
                     cmdcommand.Enabled = lvprint
             End Select
         Catch ex As Exception

@@ -162,7 +162,7 @@ Public Module TextBoxDataValidator
             End Select
         End If
         ''uses ascii to detect the enterkey
-        If FocusNextOnEnter And Asc(e.KeyChar) = 13 Then
+        If FocusNextOnEnter And Asc(e.KeyChar) = Keys.Enter Then
             ' Enter is a control character and is left unhandled. The TAB moves focus to the next
             ' control in tab order.
             SendKeys.Send("{TAB}")

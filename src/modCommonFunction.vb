@@ -36,14 +36,14 @@ Public Module modCommonFunction
     Public Function dec_numcheck(ByRef KeyAscii As Short) As Short
         If InStr(VB6.GetActiveControl().Text, ".") <> 0 And KeyAscii = Asc(".") Then
             KeyAscii = 0
-        ElseIf (KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = 8 Or KeyAscii = 46 Or KeyAscii = 13 Then
+        ElseIf (KeyAscii >= Asc("0") And KeyAscii <= Asc("9")) Or KeyAscii = Keys.Back Or KeyAscii = Asc(".") Or KeyAscii = Keys.Enter Then
             dec_numcheck = KeyAscii
         Else
             dec_numcheck = 0
         End If
     End Function
     Public Function int_numcheck(ByRef KeyAscii As Short) As Short
-        If (KeyAscii >= 48 And KeyAscii <= 57) Or KeyAscii = 8 Or KeyAscii = 13 Then
+        If (KeyAscii >= Asc("0") And KeyAscii <= Asc("9")) Or KeyAscii = Keys.Back Or KeyAscii = Keys.Enter Then
             int_numcheck = KeyAscii
         Else
             int_numcheck = 0
@@ -85,7 +85,7 @@ Public Module modCommonFunction
     ''' Enter moves focus with Tab, then Alt+Down opens the list if the next control is a drop-down.
     ''' </summary>
     Public Sub GenKeypressEvent(ByRef KeyAscii As Short)
-        If KeyAscii = 13 Then
+        If KeyAscii = Keys.Enter Then
             System.Windows.Forms.SendKeys.Send("{TAB}")
             System.Windows.Forms.SendKeys.Send("%{DOWN}")
         End If
