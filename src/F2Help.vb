@@ -186,9 +186,9 @@ Public Module F2Help
 
   Public Function UpdateDataAdapter(ds As DataSet) As Boolean
     If DbType = DatabaseType.eOracle Then
-      Dim odad As New OracleClient.OracleCommandBuilder(ada)
+      Dim oraBuilder As New OracleClient.OracleCommandBuilder(ada)
     ElseIf DbType = DatabaseType.eSqlServer Then
-      Dim sqldad As New SqlClient.SqlCommandBuilder(ada)
+      Dim sqlBuilder As New SqlClient.SqlCommandBuilder(ada)
     End If
     ada.Update(ds)
     Return True
@@ -277,7 +277,7 @@ Public Module F2Help
 
   Public Sub SetCrystalConnection(ByRef ReportDocument As ReportDocument, Optional ByVal DbName As Databases = Databases.Hospital)
 
-    Dim db As New Rijndael
+    Dim objAES As New Rijndael
     Dim DbPath As String
     Dim FileSys As StreamReader
     DbPath = Application.StartupPath
@@ -293,15 +293,15 @@ Public Module F2Help
       FileSys = New StreamReader(DbPath & "\CareWorksLIS.sys")
     End If
 
-    Dim Data As String
-    Data = FileSys.ReadLine
+    Dim encoded As String
+    encoded = FileSys.ReadLine
     FileSys.Close()
-    Dim File As String
-    File = db.Decrypt(Data)
-    Dim server As String = Split(Split(File, ";")(0), "=")(1)
-    Dim database As String = Split(Split(File, ";")(1), "=")(1)
-    Dim user As String = Split(Split(File, ";")(2), "=")(1)
-    Dim pwd As String = Split(Split(File, ";")(3), "=")(1)
+    Dim ConnString As String
+    ConnString = objAES.Decrypt(encoded)
+    Dim server As String = Split(Split(ConnString, ";")(0), "=")(1)
+    Dim database As String = Split(Split(ConnString, ";")(1), "=")(1)
+    Dim user As String = Split(Split(ConnString, ";")(2), "=")(1)
+    Dim pwd As String = Split(Split(ConnString, ";")(3), "=")(1)
     Dim myTableLogonInfos As New TableLogOnInfos
     Dim myTableLogonInfo As New TableLogOnInfo
     Dim myConnectionInfo As New ConnectionInfo
@@ -322,7 +322,7 @@ Public Module F2Help
         myTable.ApplyLogOnInfo(myTableLogonInfo)
       End If
     Next
-    db = Nothing
+    objAES = Nothing
     myTableLogonInfos = Nothing
     myTableLogonInfo = Nothing
     myConnectionInfo = Nothing
@@ -331,7 +331,7 @@ Public Module F2Help
   End Sub
 
   Public Sub SetCrystalConnectionWithLocation(ByRef ReportDocument As ReportDocument, Optional ByVal DbName As Databases = Databases.Hospital)
-    Dim db As New Rijndael
+    Dim objAES As New Rijndael
     Dim DbPath As String
     Dim FileSys As StreamReader
     DbPath = Application.StartupPath
@@ -346,15 +346,15 @@ Public Module F2Help
     ElseIf DbName = Databases.LIS Then
       FileSys = New StreamReader(DbPath & "\CareWorksLIS.sys")
     End If
-    Dim Data As String
-    Data = FileSys.ReadLine
+    Dim encoded As String
+    encoded = FileSys.ReadLine
     FileSys.Close()
-    Dim File As String
-    File = db.Decrypt(Data)
-    Dim server As String = Split(Split(File, ";")(0), "=")(1)
-    Dim database As String = Split(Split(File, ";")(1), "=")(1)
-    Dim user As String = Split(Split(File, ";")(2), "=")(1)
-    Dim pwd As String = Split(Split(File, ";")(3), "=")(1)
+    Dim ConnString As String
+    ConnString = objAES.Decrypt(encoded)
+    Dim server As String = Split(Split(ConnString, ";")(0), "=")(1)
+    Dim database As String = Split(Split(ConnString, ";")(1), "=")(1)
+    Dim user As String = Split(Split(ConnString, ";")(2), "=")(1)
+    Dim pwd As String = Split(Split(ConnString, ";")(3), "=")(1)
     Dim myTableLogonInfos As New TableLogOnInfos
     Dim myTableLogonInfo As New TableLogOnInfo
     Dim myConnectionInfo As New ConnectionInfo
@@ -376,7 +376,7 @@ Public Module F2Help
         myTable.Location = myTable.Location
       End If
     Next
-    db = Nothing
+    objAES = Nothing
     myTableLogonInfos = Nothing
     myTableLogonInfo = Nothing
     myConnectionInfo = Nothing

@@ -41,7 +41,7 @@ Public Module GeneralModule
     Public denom(20) As String
     Public mamt(20) As String
 
-    Private ClrTextboxClrReadonly As Color = Color.FromArgb(242, 242, 242)
+    Private TextboxClrReadonly As Color = Color.FromArgb(242, 242, 242)
     Private TextboxClrEditable As Color = Color.White
     Private TextboxClrFocused As Color = Color.FromArgb(251, 249, 172)
 
@@ -221,7 +221,7 @@ Public Module GeneralModule
         Return strTime
     End Function
     Public Function GetDateTime(ByVal strDt As String) As Date
-        Dim mdyResult As Date
+        Dim dtResult As Date
         Dim strInputDate As String
         strInputDate = strDt
         strInputDate = Replace(strInputDate, "-", "/")
@@ -239,8 +239,8 @@ Public Module GeneralModule
         'Take the YY part and convert it to Int. The year
         yr = Mid(strInputDate, k + 1)
         'Build the date from the given parts
-        mdyResult = DateSerial(yr, mon, day)
-        Return mdyResult
+        dtResult = DateSerial(yr, mon, day)
+        Return dtResult
     End Function
     Public Function cheDate(ByRef txtDate As Object) As Boolean
         If Trim(txtDate.Text) <> "" Then
@@ -313,7 +313,7 @@ Public Module GeneralModule
     End Function
     Public Function GetYMD(ByVal strDt As String, ByRef txty As TextBox, ByRef txtM As TextBox, ByRef txtD As TextBox) As Date
         Dim d1 As Date
-        Const CurrentYear As Integer = 1850
+        Const MinYear As Integer = 1850
         Const MaxYear As Integer = 2200
         ' Variable declaration 
         Dim mdyResult As Date
@@ -345,7 +345,7 @@ Public Module GeneralModule
             'Take the YY part and convert it to Int. The year
             yr = Mid(strInputDate, k + 1)
 
-            If Val(yr) <= CurrentYear Or Val(yr) > Year(Date.Today) Then
+            If Val(yr) <= MinYear Or Val(yr) > Year(Date.Today) Then
                 txty.Text = ""
                 txtM.Text = ""
                 txtD.Text = ""
@@ -1252,22 +1252,22 @@ ExitGetYMD:
         On Error GoTo Err_Line
         Dim nResults As String
         Dim nFraction As Double
-        Dim LtxtCount As Long
+        Dim lngGroup As Long
         nFraction = myNumber - Int(myNumber)
         myNumber = Fix(myNumber)
-        LtxtCount = myNumber Mod 1000
+        lngGroup = myNumber Mod 1000
         myNumber = myNumber \ 1000
         If myNumber < 1 Then
-            nResults = LtxtCount
+            nResults = lngGroup
         Else
-            nResults = Format(LtxtCount, "#000")
+            nResults = Format(lngGroup, "#000")
             While myNumber > 0
-                LtxtCount = myNumber Mod 100
+                lngGroup = myNumber Mod 100
                 myNumber = myNumber \ 100
                 If myNumber > 0 Then
-                    nResults = Format(LtxtCount, "#00") & "," & nResults
+                    nResults = Format(lngGroup, "#00") & "," & nResults
                 Else
-                    nResults = LtxtCount & "," & nResults
+                    nResults = lngGroup & "," & nResults
                 End If
             End While
         End If
@@ -1280,7 +1280,7 @@ Err_Line:
     End Function
     Public Sub RemarkHelp(ByVal iSelection As Int32, ByVal Lst As ListBox, ByVal txtCd As TextBox, ByVal lTop As Long, Optional ByVal Typ As Int32 = 0)
 
-        Dim SelectedText As String = ""
+        Dim ItemText As String = ""
         Dim ds As New DataSet, i As Integer
 
         Select Case iSelection
@@ -1295,8 +1295,8 @@ Err_Line:
         ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then
             For i = 0 To ds.Tables(0).Rows.Count - 1
-                SelectedText = ds.Tables(0).Rows(i).Item("dcd")
-                Lst.Items.Add(SelectedText)
+                ItemText = ds.Tables(0).Rows(i).Item("dcd")
+                Lst.Items.Add(ItemText)
             Next
         End If
     End Sub
@@ -1433,11 +1433,11 @@ Err_Line:
     Private Sub TxtSetHandlers(ByVal txt As TextBox)
         AddHandler txt.Enter, AddressOf TxtEnter
         AddHandler txt.LostFocus, AddressOf TxtLostFocus
-        AddHandler txt.EnabledChanged, AddressOf TxEnabledChanged
-        AddHandler txt.ReadOnlyChanged, AddressOf TxEnabledChanged
+        AddHandler txt.EnabledChanged, AddressOf TxtEnabledChanged
+        AddHandler txt.ReadOnlyChanged, AddressOf TxtEnabledChanged
 
         If txt.ReadOnly Or (txt.Enabled = False) Then
-            txt.BackColor = ClrTextboxClrReadonly
+            txt.BackColor = TextboxClrReadonly
         Else
             txt.BackColor = TextboxClrEditable
         End If
@@ -1456,11 +1456,11 @@ Err_Line:
         End If
     End Sub
 
-    Private Sub TxEnabledChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub TxtEnabledChanged(ByVal sender As Object, ByVal e As EventArgs)
         If sender.Enabled = True And sender.ReadOnly = False Then
             sender.BackColor = TextboxClrEditable
         Else
-            sender.BackColor = ClrTextboxClrReadonly
+            sender.BackColor = TextboxClrReadonly
         End If
 
     End Sub
@@ -1705,7 +1705,7 @@ Err_Line:
     Public Sub PostError(ByVal Exc As Exception, Optional ByVal NetID As Integer = 0)
 
         Dim Errdec As String = Exc.ToString
-        Dim errorLog As Object
+        Dim drModule As Object
         Dim MainSQL As Object
         Dim compname As String = My.Computer.Name.ToString
         Dim UsrID As String
@@ -1720,17 +1720,17 @@ Err_Line:
                       " where(b.netid = " & Val(NetID) & ")"
 
             If NetID > 0 Then
-                errorLog = GetDataReaderObj(strQuery, Databases.Hospital)
+                drModule = GetDataReaderObj(strQuery, Databases.Hospital)
 
-                If errorLog.hasrows = True Then
-                    errorLog.read()
-                    MainSQL = "INSERT INTO errorlog (OnDate,CompName,NetID,ModCd,ModDcd,SubModCd,SubModDcd,UsrID,ErrDcd) VALUES (GETDATE(),'" & Replace(compname, "'", "''") & "'," & NetID & "," & errorLog.item("modcd") & ",'" & Replace(errorLog.item("modname").ToString, "'", "''") & "'," & errorLog.item("submodcd") & ",'" & Replace(errorLog.item("submodname").ToString, "'", "''") & "','" & Replace(UsrID, "'", "''") & "','" & Errdec.ToString & "')"
+                If drModule.hasrows = True Then
+                    drModule.read()
+                    MainSQL = "INSERT INTO errorlog (OnDate,CompName,NetID,ModCd,ModDcd,SubModCd,SubModDcd,UsrID,ErrDcd) VALUES (GETDATE(),'" & Replace(compname, "'", "''") & "'," & NetID & "," & drModule.item("modcd") & ",'" & Replace(drModule.item("modname").ToString, "'", "''") & "'," & drModule.item("submodcd") & ",'" & Replace(drModule.item("submodname").ToString, "'", "''") & "','" & Replace(UsrID, "'", "''") & "','" & Errdec.ToString & "')"
                     ExecuteQuery(MainSQL)
                 Else
                     MainSQL = "INSERT INTO errorlog (OnDate,CompName,UsrID,ErrDcd) VALUES (GETDATE(),'" & Replace(compname, "'", "''") & "','" & Replace(UsrID, "'", "''") & "','" & Errdec & "')"
                     ExecuteQuery(MainSQL)
                 End If
-                CloseDataReader(errorLog)
+                CloseDataReader(drModule)
             Else
                 MainSQL = "INSERT INTO errorlog (OnDate,CompName,UsrID,ErrDcd) VALUES (GETDATE(),'" & Replace(compname, "'", "''") & "','" & Replace(UsrID, "'", "''") & "','" & Errdec & "')"
                 ExecuteQuery(MainSQL)

@@ -19,7 +19,7 @@ Public Class PaymentDetails
     Private _Totalamt As Double
     Private _Concessionamt As Double
     Private _IsConcessionShow As Boolean
-    Private _IsDeposit As Boolean
+    Private _IsDepositShow As Boolean
 
     ''' <summary>
     ''' Load reads the properties once, so callers must set them before ShowDialog; later changes
@@ -120,10 +120,10 @@ Public Class PaymentDetails
 
     Public Property IsDepositShow() As Boolean
         Get
-            Return _IsDeposit
+            Return _IsDepositShow
         End Get
         Set(ByVal value As Boolean)
-            _IsDeposit = value
+            _IsDepositShow = value
         End Set
     End Property
 

@@ -59,7 +59,7 @@ Public Module Security
     End Sub
 
     Public Sub SetRights(ByVal SettingStr As String)
-        Dim v_ActiveOnly As Object
+        Dim v_Settings As Object
         If GeneralModule.GetDcd1("data1", "rulemst", "  ruleid=592") = "Y" Then
             Gv_Usr_Id = GetSetting("SS-CAREWORKS", "MAIN", "USERID", "")
 
@@ -71,23 +71,23 @@ Public Module Security
                 gv_FinYear = Val(GetSetting("ss-careworks", "fa", "yr", ""))
             End If
         Else
-            v_ActiveOnly = Split(SettingStr, "|")
+            v_Settings = Split(SettingStr, "|")
 
-            If IsArray(v_ActiveOnly) Then
+            If IsArray(v_Settings) Then
 
-                Gv_Usr_Id = v_ActiveOnly(0)
-                If UBound(v_ActiveOnly) >= 1 Then gv_modcd = v_ActiveOnly(1)
-                If UBound(v_ActiveOnly) >= 2 Then gv_submodcd = v_ActiveOnly(2)
-                If UBound(v_ActiveOnly) >= 3 Then gv_netid = v_ActiveOnly(3)
-                If UBound(v_ActiveOnly) >= 4 Then gv_save = v_ActiveOnly(4)
-                If UBound(v_ActiveOnly) >= 5 Then gv_delete = v_ActiveOnly(5)
-                If UBound(v_ActiveOnly) >= 6 Then gv_print = v_ActiveOnly(6)
-                If UBound(v_ActiveOnly) >= 7 Then gv_shft = v_ActiveOnly(7)
-                If UBound(v_ActiveOnly) >= 8 Then gv_FinYear = v_ActiveOnly(8)
-                If UBound(v_ActiveOnly) >= 9 Then gv_CoCode = v_ActiveOnly(9)
-                If UBound(v_ActiveOnly) >= 10 Then gv_DivCode = v_ActiveOnly(10)
-                If UBound(v_ActiveOnly) >= 11 Then gv_LocCode = v_ActiveOnly(11)
-                If UBound(v_ActiveOnly) >= 12 Then gv_AddExeParameter = v_ActiveOnly(12)
+                Gv_Usr_Id = v_Settings(0)
+                If UBound(v_Settings) >= 1 Then gv_modcd = v_Settings(1)
+                If UBound(v_Settings) >= 2 Then gv_submodcd = v_Settings(2)
+                If UBound(v_Settings) >= 3 Then gv_netid = v_Settings(3)
+                If UBound(v_Settings) >= 4 Then gv_save = v_Settings(4)
+                If UBound(v_Settings) >= 5 Then gv_delete = v_Settings(5)
+                If UBound(v_Settings) >= 6 Then gv_print = v_Settings(6)
+                If UBound(v_Settings) >= 7 Then gv_shft = v_Settings(7)
+                If UBound(v_Settings) >= 8 Then gv_FinYear = v_Settings(8)
+                If UBound(v_Settings) >= 9 Then gv_CoCode = v_Settings(9)
+                If UBound(v_Settings) >= 10 Then gv_DivCode = v_Settings(10)
+                If UBound(v_Settings) >= 11 Then gv_LocCode = v_Settings(11)
+                If UBound(v_Settings) >= 12 Then gv_AddExeParameter = v_Settings(12)
             Else
                 If SettingStr <> "" Then Gv_Usr_Id = SettingStr
 
@@ -382,16 +382,16 @@ Public Module Security
         Dim v_TContent As Object
         Dim Command As String
         Dim configFile As Object
-        Dim Lvconfigfile As Object
+        Dim lvSql As Object
         Dim v_RtnValue As Object
         Dim v_LvResult As Object
         Dim drE As Object
 
         sReg = ""
         On Error GoTo Vberr
-        Lvconfigfile = " select ModCd,SubModCd,path,Defpath ,tablename from module a ,netid b where a.netid = b.srno " & " And b.srno =" & SrNo & ""
+        lvSql = " select ModCd,SubModCd,path,Defpath ,tablename from module a ,netid b where a.netid = b.srno " & " And b.srno =" & SrNo & ""
 
-        Mysql = Lvconfigfile
+        Mysql = lvSql
         drE = F2Help.GetDataReaderObj(Mysql, Databases.Hospital)
         Dim v_Output As String
 
@@ -401,9 +401,9 @@ Public Module Security
 
         If drE.hasrows = True Then
             drE.read()
-            Lvconfigfile = "Select * From s_UserDet where ModCd = " & drE.item("ModCd") & " AND SubModCd = " & drE.item("subModCd") & " and UserId = '" & Replace(Gv_Usr_Id, "'", "''") & "'"
+            lvSql = "Select * From s_UserDet where ModCd = " & drE.item("ModCd") & " AND SubModCd = " & drE.item("subModCd") & " and UserId = '" & Replace(Gv_Usr_Id, "'", "''") & "'"
 
-            F2Help.GetDataReader(Lvconfigfile, Databases.Hospital)
+            F2Help.GetDataReader(lvSql, Databases.Hospital)
             If dr.hasrows = True Then
                 dr.read()
                 If dr.item("access") = 0 Then

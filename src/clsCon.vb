@@ -16,11 +16,11 @@ Public Class clsCon
   Public Shared consql As String
     Public Shared Function OpenDatabase() As Boolean
         Dim objmyAES As Rijndael = New Rijndael()
-        Dim sSysFileName As String
-        Dim str1 As String, strPath As String
+        Dim sConnString As String
+        Dim strTimeout As String, strPath As String
         ' This prefix is used only on the SQL Server branch; Oracle strings are used exactly as
         ' stored. For example, a CnnTimeOut of 30 gives "Connection Timeout=30;".
-        str1 = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
+        strTimeout = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
         strPath = Application.StartupPath
         Dim objFile As FileInfo = New System.IO.FileInfo(strPath & "\" & "CareWorks.sys")
         If objFile.Exists Then
@@ -35,26 +35,26 @@ Public Class clsCon
         Else
             MsgBox("CareWorks.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
         End If
-        sSysFileName = consql
+        sConnString = consql
         ' Any decrypted string containing "Initial Catalog" is treated as SQL Server, and
         ' everything else as Oracle. InStr is case-sensitive here, so "initial catalog" would
         ' select Oracle. The shared DbType keeps whichever module was opened last.
-        If (InStr(sSysFileName, "Initial Catalog") > 0) Then
+        If (InStr(sConnString, "Initial Catalog") > 0) Then
             cnn = New SqlClient.SqlConnection
             DbType = DatabaseType.eSqlServer
         Else
             cnn = New OracleClient.OracleConnection
             DbType = DatabaseType.eOracle
         End If
-        If (InStr(sSysFileName, "Initial Catalog") > 0) Then
+        If (InStr(sConnString, "Initial Catalog") > 0) Then
             ' The timeout and MARS keys come before the file's own keys. If the file repeats a
             ' key, the later value is the one used. MARS lets several readers stay open on one
             ' connection.
-            cnn.ConnectionString = str1 & "MultipleActiveResultsets=True;" & sSysFileName
+            cnn.ConnectionString = strTimeout & "MultipleActiveResultsets=True;" & sConnString
         Else
-            cnn.ConnectionString = sSysFileName
+            cnn.ConnectionString = sConnString
         End If
-        consql = sSysFileName
+        consql = sConnString
         ' Open throws when it fails, so this function either returns True or raises an exception.
         ' It never returns False.
         cnn.Open()
@@ -75,10 +75,10 @@ Public Class clsCon
     Public Shared Function OpenDatabaseHospital() As Boolean
         Dim objmyAES As Rijndael = New Rijndael()
         Dim encoded As String
-        Dim sSysFileName As String
-        Dim str1 As String
+        Dim sConnString As String
+        Dim strTimeout As String
         Dim strPath As String
-        str1 = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
+        strTimeout = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
         strPath = Application.StartupPath
         Dim objFile As FileInfo = New System.IO.FileInfo(strPath & "\" & "CareWorksHospital.sys")
         If objFile.Exists Then
@@ -89,18 +89,18 @@ Public Class clsCon
         Else
             MsgBox("CareWorksHospital.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
         End If
-        sSysFileName = consql
-        If (InStr(sSysFileName, "Initial Catalog") > 0) Then
+        sConnString = consql
+        If (InStr(sConnString, "Initial Catalog") > 0) Then
             cnnHospital = New SqlClient.SqlConnection
             DbType = DatabaseType.eSqlServer
         Else
             cnnHospital = New OracleClient.OracleConnection
             DbType = DatabaseType.eOracle
         End If
-        If (InStr(sSysFileName, "Initial Catalog") > 0) Then
-            cnnHospital.ConnectionString = str1 & "MultipleActiveResultsets=True;" & sSysFileName
+        If (InStr(sConnString, "Initial Catalog") > 0) Then
+            cnnHospital.ConnectionString = strTimeout & "MultipleActiveResultsets=True;" & sConnString
         Else
-            cnnHospital.ConnectionString = sSysFileName
+            cnnHospital.ConnectionString = sConnString
         End If
         cnnHospital.Open()
         ReadReg()
@@ -110,10 +110,10 @@ Public Class clsCon
     Public Shared Function OpenDatabasePharma() As Boolean
         Dim objmyAES As Rijndael = New Rijndael()
         Dim encoded As String
-        Dim sSysFileName As String
-        Dim str1 As String
+        Dim sConnString As String
+        Dim strTimeout As String
         Dim strPath As String
-        str1 = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
+        strTimeout = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
         strPath = Application.StartupPath
         Dim objFile As FileInfo = New System.IO.FileInfo(strPath & "\" & "CareWorksPharma.sys")
         If objFile.Exists Then
@@ -124,18 +124,18 @@ Public Class clsCon
         Else
             MsgBox("CareWorksPharma.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
         End If
-        sSysFileName = consql
-        If (InStr(sSysFileName, "Initial Catalog") > 0) Then
+        sConnString = consql
+        If (InStr(sConnString, "Initial Catalog") > 0) Then
             cnnPharma = New SqlClient.SqlConnection
             DbType = DatabaseType.eSqlServer
         Else
             cnnPharma = New OracleClient.OracleConnection
             DbType = DatabaseType.eOracle
         End If
-        If (InStr(sSysFileName, "Initial Catalog") > 0) Then
-            cnnPharma.ConnectionString = str1 & "MultipleActiveResultsets=True;" & sSysFileName
+        If (InStr(sConnString, "Initial Catalog") > 0) Then
+            cnnPharma.ConnectionString = strTimeout & "MultipleActiveResultsets=True;" & sConnString
         Else
-            cnnPharma.ConnectionString = sSysFileName
+            cnnPharma.ConnectionString = sConnString
         End If
         cnnPharma.Open()
         ReadReg()
@@ -145,10 +145,10 @@ Public Class clsCon
     Public Shared Function OpenDatabaseFA() As Boolean
         Dim objmyAES As Rijndael = New Rijndael()
         Dim encoded As String
-        Dim sSysFileName As String
-        Dim str1 As String
+        Dim sConnString As String
+        Dim strTimeout As String
         Dim strPath As String
-        str1 = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
+        strTimeout = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
         strPath = Application.StartupPath
         Dim objFile As FileInfo = New System.IO.FileInfo(strPath & "\" & "CareWorksFA.sys")
         If objFile.Exists Then
@@ -159,18 +159,18 @@ Public Class clsCon
         Else
             MsgBox("CareWorksFA.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
         End If
-        sSysFileName = consql
-        If (InStr(sSysFileName, "Initial Catalog") > 0) Then
+        sConnString = consql
+        If (InStr(sConnString, "Initial Catalog") > 0) Then
             cnnFA = New SqlClient.SqlConnection
             DbType = DatabaseType.eSqlServer
         Else
             cnnFA = New OracleClient.OracleConnection
             DbType = DatabaseType.eOracle
         End If
-        If (InStr(sSysFileName, "Initial Catalog") > 0) Then
-            cnnFA.ConnectionString = str1 & "MultipleActiveResultsets=True;" & sSysFileName
+        If (InStr(sConnString, "Initial Catalog") > 0) Then
+            cnnFA.ConnectionString = strTimeout & "MultipleActiveResultsets=True;" & sConnString
         Else
-            cnnFA.ConnectionString = sSysFileName
+            cnnFA.ConnectionString = sConnString
         End If
         cnnFA.Open()
         ReadReg()
@@ -179,10 +179,10 @@ Public Class clsCon
     Public Shared Function OpenDatabasePayroll() As Boolean
         Dim objmyAES As Rijndael = New Rijndael()
         Dim encoded As String
-        Dim sSysFileName As String
-        Dim str1 As String
+        Dim sConnString As String
+        Dim strTimeout As String
         Dim strPath As String
-        str1 = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
+        strTimeout = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
         strPath = Application.StartupPath
         Dim objFile As FileInfo = New System.IO.FileInfo(strPath & "\" & "CareWorksPayroll.sys")
         If objFile.Exists Then
@@ -193,18 +193,18 @@ Public Class clsCon
         Else
             MsgBox("CareWorksPayroll.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
         End If
-        sSysFileName = consql
-        If (InStr(sSysFileName, "Initial Catalog") > 0) Then
+        sConnString = consql
+        If (InStr(sConnString, "Initial Catalog") > 0) Then
             cnnPayroll = New SqlClient.SqlConnection
             DbType = DatabaseType.eSqlServer
         Else
             cnnPayroll = New OracleClient.OracleConnection
             DbType = DatabaseType.eOracle
         End If
-        If (InStr(sSysFileName, "Initial Catalog") > 0) Then
-            cnnPayroll.ConnectionString = str1 & "MultipleActiveResultsets=True;" & sSysFileName
+        If (InStr(sConnString, "Initial Catalog") > 0) Then
+            cnnPayroll.ConnectionString = strTimeout & "MultipleActiveResultsets=True;" & sConnString
         Else
-            cnnPayroll.ConnectionString = sSysFileName
+            cnnPayroll.ConnectionString = sConnString
         End If
         cnnPayroll.Open()
         ReadReg()
@@ -213,11 +213,11 @@ Public Class clsCon
     Public Shared Function OpenDatabaseLIS() As Boolean
         Dim objmyAES As Rijndael = New Rijndael()
         Dim encoded As String
-        Dim sSysFileName As String
-        Dim str1 As String
+        Dim sConnString As String
+        Dim strTimeout As String
         Dim strPath As String
         strPath = Application.StartupPath
-        str1 = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
+        strTimeout = "Connection Timeout=" & Main.CnnTimeOut.ToString & ";"
         Dim objFile As FileInfo = New System.IO.FileInfo(strPath & "\" & "CareWorksLIS.sys")
         If objFile.Exists Then
             Dim objread As StreamReader = New StreamReader(strPath & "\" & "CareWorksLIS.sys")
@@ -227,18 +227,18 @@ Public Class clsCon
         Else
             MsgBox("CareWorksLIS.sys is not present in the application server", MsgBoxStyle.Information, GV_PRODUCTNAME)
         End If
-        sSysFileName = consql
-        If (InStr(sSysFileName, "Initial Catalog") > 0) Then
+        sConnString = consql
+        If (InStr(sConnString, "Initial Catalog") > 0) Then
             cnnLIS = New SqlClient.SqlConnection
             DbType = DatabaseType.eSqlServer
         Else
             cnnLIS = New OracleClient.OracleConnection
             DbType = DatabaseType.eOracle
         End If
-        If (InStr(sSysFileName, "Initial Catalog") > 0) Then
-            cnnLIS.ConnectionString = str1 & "MultipleActiveResultsets=True;" & sSysFileName
+        If (InStr(sConnString, "Initial Catalog") > 0) Then
+            cnnLIS.ConnectionString = strTimeout & "MultipleActiveResultsets=True;" & sConnString
         Else
-            cnnLIS.ConnectionString = sSysFileName
+            cnnLIS.ConnectionString = sConnString
         End If
         cnnLIS.Open()
         ReadReg()
