@@ -43,7 +43,7 @@ Public Module CareWorks2G
                 ' throw. There is no handler here, so the exception reaches the caller's Try.
                 iSchemeCd = CShort(clsgen1.Tables(0).Rows(i).Item("Data1"))
                 gv_SchemeCode = iSchemeCd
-                If Val(CStr(iSchemeCd)) = 0 Then
+                If iSchemeCd = 0 Then
                     CalDefScheme = True
                     ErrMsg1 = "Set Default Scheme code in Rule Master for Rule Id 12"
                     Exit Function
@@ -218,7 +218,7 @@ Public Module CareWorks2G
             str = ""
             If Val(lvIpNo) = 0 Then
                 str = "Select  std_rt_1 , min_std_rt_1 , max_std_rt_1 " & _
-                  "from srv_mst_rt  Where scheme_cd = " & Val(CStr(iSchemeCd)) & " " & _
+                  "from srv_mst_rt  Where scheme_cd = " & iSchemeCd & " " & _
                   " And chrg_Cd = " & Val(lvChrgCd) & " " & _
                   " And srv_cd = " & Val(lvSrvCd) & " " & _
                   " And ptn_cls_cd = " & Val(lvPtnClsCd)
@@ -254,7 +254,7 @@ Public Module CareWorks2G
                         ' uses the _1 columns. An earlier admission uses the _2 columns.
                         If adm_dt >= cut_off_date Then
                             str = "Select  std_rt_1 , min_std_rt_1 , max_std_rt_1 " & _
-                              "from srv_mst_rt  Where scheme_cd = " & Val(CStr(iSchemeCd)) & " " & _
+                              "from srv_mst_rt  Where scheme_cd = " & iSchemeCd & " " & _
                               " And chrg_Cd = " & Val(lvChrgCd) & " " & _
                               " And srv_cd = " & Val(lvSrvCd) & " " & _
                               " And ptn_cls_cd = " & Val(lvPtnClsCd)
@@ -263,7 +263,7 @@ Public Module CareWorks2G
                             ' The _2 min and max columns are aliased to the _1 names, so the
                             ' reading loop below works for both sets.
                             str = "Select  std_rt_2 , min_std_rt_2 min_std_rt_1 , max_std_rt_2 max_std_rt_1 " & _
-                             "from srv_mst_rt  Where scheme_cd = " & Val(CStr(iSchemeCd)) & " " & _
+                             "from srv_mst_rt  Where scheme_cd = " & iSchemeCd & " " & _
                              " And chrg_Cd = " & Val(lvChrgCd) & " " & _
                              " And srv_cd = " & Val(lvSrvCd) & " " & _
                              " And ptn_cls_cd = " & Val(lvPtnClsCd)
@@ -307,7 +307,7 @@ Public Module CareWorks2G
                 Next i
             Else
                 calRate = True
-                ErrMsg1 = "Enter record in service rate master for scheme code " & Val(CStr(iSchemeCd))
+                ErrMsg1 = "Enter record in service rate master for scheme code " & iSchemeCd
                 If ShowRateNotFoundMsg Then MsgBox(ErrMsg1, MsgBoxStyle.Information, GV_PRODUCTNAME)
             End If
             clsgen1.Dispose()
@@ -601,7 +601,7 @@ Public Module CareWorks2G
             Dim cut_off_date As Date
             str = ""
             If Val(lvIpNo) = 0 Then
-                str = "Select  prcnt_amt_1 as prcnt_amt from srv_mst_rt Where scheme_cd = " & Val(CStr(iSchemeCd)) & " " & _
+                str = "Select  prcnt_amt_1 as prcnt_amt from srv_mst_rt Where scheme_cd = " & iSchemeCd & " " & _
                   " And chrg_Cd = " & Val(lvChrgCd) & " " & _
                   " And srv_cd = " & Val(lvSrvCd) & " " & _
                   " And ptn_cls_cd = " & Val(lvPtnClsCd)
@@ -631,13 +631,13 @@ Public Module CareWorks2G
                         ' The cut-off rule is the same as in calRate: on or after the date uses
                         ' prcnt_amt_1, earlier uses prcnt_amt_2.
                         If adm_dt >= cut_off_date Then
-                            str = "Select  prcnt_amt_1 as prcnt_amt from srv_mst_rt Where scheme_cd = " & Val(CStr(iSchemeCd)) & " " & _
+                            str = "Select  prcnt_amt_1 as prcnt_amt from srv_mst_rt Where scheme_cd = " & iSchemeCd & " " & _
                              " And chrg_Cd = " & Val(lvChrgCd) & " " & _
                              " And srv_cd = " & Val(lvSrvCd) & " " & _
                              " And ptn_cls_cd = " & Val(lvPtnClsCd)
                         Else
 
-                            str = "Select  prcnt_amt_2 as prcnt_amt from srv_mst_rt Where scheme_cd = " & Val(CStr(iSchemeCd)) & " " & _
+                            str = "Select  prcnt_amt_2 as prcnt_amt from srv_mst_rt Where scheme_cd = " & iSchemeCd & " " & _
                               " And chrg_Cd = " & Val(lvChrgCd) & " " & _
                               " And srv_cd = " & Val(lvSrvCd) & " " & _
                               " And ptn_cls_cd = " & Val(lvPtnClsCd)

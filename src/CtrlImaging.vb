@@ -22,8 +22,7 @@ Public Module CtrlImaging
         ' Rows are applied in table order, so if two rows share a Ctrl_typ the later one wins. A
         ' row whose Ctrl_typ matches no Case is ignored.
         For i = 0 To DsRead.Tables(0).Rows.Count - 1
-            Dim tmpString As String = DsRead.Tables(0).Rows(i).Item("CTRL_TYP").ToString
-            Select Case tmpString
+            Select Case DsRead.Tables(0).Rows(i).Item("CTRL_TYP").ToString
                 Case "Button"
                     Dim Ctrl As Control
                     ' The descent goes two levels deep, and only GroupBox inside GroupBox or Panel
@@ -284,7 +283,7 @@ Public Module CtrlImaging
                     frm.Font = New System.Drawing.Font(DsRead.Tables(0).Rows(i).Item("font_name").ToString(), _
                                     CType(DsRead.Tables(0).Rows(i).Item("font_size"), Single), _
                                     CType(DsRead.Tables(0).Rows(i).Item("font_style"), System.Drawing.FontStyle), _
-                                    CType(System.Drawing.GraphicsUnit.Point, System.Drawing.GraphicsUnit), _
+                                    System.Drawing.GraphicsUnit.Point, _
                                     CType(0, System.Byte))
                     frm.ForeColor = System.Drawing.Color.FromName(DsRead.Tables(0).Rows(i).Item("fore_color"))
             End Select
@@ -319,7 +318,7 @@ Public Module CtrlImaging
             ctrl.Font = New System.Drawing.Font(DsRead.Tables(0).Rows(RowNum).Item("font_name").ToString(), _
                      CType(DsRead.Tables(0).Rows(RowNum).Item("font_size"), Single), _
                      CType(DsRead.Tables(0).Rows(RowNum).Item("font_style"), System.Drawing.FontStyle), _
-                     CType(System.Drawing.GraphicsUnit.Point, System.Drawing.GraphicsUnit), _
+                     System.Drawing.GraphicsUnit.Point, _
                      CType(0, System.Byte))
             ctrl.ForeColor = System.Drawing.Color.FromName(DsRead.Tables(0).Rows(RowNum).Item("fore_color"))
         End If

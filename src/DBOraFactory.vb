@@ -3,7 +3,6 @@ Imports System.Data.OracleClient
 Imports System.Data.SqlClient
 Public Class DBOraFactory
     Inherits DBAbstractFactory
-    Private strExcp As String
     ''' <summary>
     ''' One transaction shared by every instance. It holds whichever connection's transaction
     ''' BeginExecution started last. Commit and Rollback are late-bound on it, so they need a
@@ -66,10 +65,8 @@ Public Class DBOraFactory
         ' Command as Nothing, so the first late-bound call on it fails.
         If DbType = DatabaseType.eOracle Then
             Command = New OracleClient.OracleCommand
-            parameter = New OracleClient.OracleParameter
         ElseIf DbType = DatabaseType.eSqlServer Then
             Command = New SqlClient.SqlCommand
-            parameter = New SqlClient.SqlParameter
         End If
         Try
             If ForDB = GeneralModule.Databases.Hospital Then
@@ -110,16 +107,12 @@ Public Class DBOraFactory
         Dim Command, parameter, DataAdaptor As Object
         If DbType = DatabaseType.eOracle Then
             Command = New OracleClient.OracleCommand
-            parameter = New OracleClient.OracleParameter
-            DataAdaptor = New OracleClient.OracleDataAdapter
         ElseIf DbType = DatabaseType.eSqlServer Then
             Command = New SqlClient.SqlCommand
-            parameter = New SqlClient.SqlParameter
-            DataAdaptor = New SqlClient.SqlDataAdapter
         End If
         Dim OraDataSet As New DBOraDataSet
         Dim Param As DBRequest.Parameter
-        Dim ParamOut As New DBRequest.Parameter
+        Dim ParamOut As DBRequest.Parameter
         Dim requestOut As DBRequest = New DBRequest
         Try
             If ForDB = GeneralModule.Databases.Hospital Then
@@ -189,8 +182,6 @@ Public Class DBOraFactory
                 Command.Transaction = tranORA
             End If
             If DbType = DatabaseType.eOracle Then
-                ' The adapter is rebuilt around the configured Command. The one created above
-                ' carries no command.
                 DataAdaptor = New OracleClient.OracleDataAdapter(Command)
             ElseIf DbType = DatabaseType.eSqlServer Then
                 DataAdaptor = New SqlClient.SqlDataAdapter(Command)
@@ -242,14 +233,12 @@ Public Class DBOraFactory
     Public Overrides Function ExecuteNonQuery(ByRef Request As DBRequest, Optional ByVal ForDB As GeneralModule.Databases = GeneralModule.Databases.Hospital) As DBNonQuery
         Dim Command, parameter As Object
         Dim Param As DBRequest.Parameter
-        Dim ParamOut As New DBRequest.Parameter
+        Dim ParamOut As DBRequest.Parameter
         Dim requestOut As DBRequest = New DBRequest
         If DbType = DatabaseType.eOracle Then
             Command = New OracleClient.OracleCommand
-            parameter = New OracleClient.OracleParameter
         ElseIf DbType = DatabaseType.eSqlServer Then
             Command = New SqlClient.SqlCommand
-            parameter = New SqlClient.SqlParameter
         End If
         If ForDB = GeneralModule.Databases.Hospital Then
             Command.Connection = cnn
@@ -280,13 +269,13 @@ Public Class DBOraFactory
                 If DbType = DatabaseType.eSqlServer Then
                     If Param.ParamDirection = ParameterDirection.Output Then
                         If (Param.ParamType = DBRequest.DtType.Character) Then
-                            Param.ParamType = DBRequest.DtType.Character
+                            Param.ParamType = DBRequest.DtType.SqlChar
                         End If
                         If (Param.ParamType = DBRequest.DtType.Number) Then
-                            Param.ParamType = DBRequest.DtType.DateTime
+                            Param.ParamType = DBRequest.DtType.SqlFloat
                         End If
                         If (Param.ParamType = DBRequest.DtType.Varchar) Then
-                            Param.ParamType = DBRequest.DtType.Varchar
+                            Param.ParamType = DBRequest.DtType.SqlVarChar
                         End If
                         parameter = Command.Parameters.Add("@" & Param.ParamName, Param.ParamType, Param.ParamSize)
                         parameter.Direction = ParameterDirection.Output
@@ -366,10 +355,8 @@ Public Class DBOraFactory
             Dim Param As DBRequest.Parameter
             If DbType = DatabaseType.eOracle Then
                 Command = New OracleClient.OracleCommand
-                parameter = New OracleClient.OracleParameter
             ElseIf DbType = DatabaseType.eSqlServer Then
                 Command = New SqlClient.SqlCommand
-                parameter = New SqlClient.SqlParameter
             End If
             If ForDB = GeneralModule.Databases.Hospital Then
                 Command.Connection = cnn

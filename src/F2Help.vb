@@ -9,8 +9,6 @@ Public Module F2Help
   Public drOra As OracleClient.OracleDataReader
   Public drSql As SqlClient.SqlDataReader
   Private intCount As Integer
-  Private intCount1 As Integer
-  Private ds As New DataSet
   Public NetIDParamNCopies As Integer
 
   Public Class NetIDParam
@@ -76,8 +74,6 @@ Public Module F2Help
       If m_bTransactional = "Y" Then
         cmd.transaction = tranORA
       End If
-
-      dr = drOra
     Else '=DatabaseType.eSqlServer
       If ForDB = Databases.Hospital Then
         cmd = New SqlClient.SqlCommand(strSql, cnn)
@@ -94,8 +90,6 @@ Public Module F2Help
       If m_bTransactional = "Y" Then
         cmd.transaction = tranORA
       End If
-
-      dr = drSql
     End If
     dr = cmd.ExecuteReader
     cmd.Dispose()
@@ -119,7 +113,6 @@ Public Module F2Help
       If m_bTransactional = "Y" Then
         cmd.Transaction = tranORA
       End If
-      d = drOra
     Else '=DatabaseType.eSqlServer
       If ForDB = Databases.Hospital Then
         cmd = New SqlClient.SqlCommand(strSql, cnn)
@@ -136,7 +129,6 @@ Public Module F2Help
       If m_bTransactional = "Y" Then
         cmd.Transaction = tranORA
       End If
-      d = drSql
     End If
     d = cmd.ExecuteReader
     cmd.Dispose()
@@ -247,7 +239,6 @@ Public Module F2Help
     Dim db As New DBOraFactory
     Try
       Dim req As New DBRequest
-      db = New DBOraFactory
       db.BeginExecution("Y", Databases.Hospital)
       With req
         .Command = sql

@@ -111,7 +111,6 @@ Public Module GeneralModule
     End Sub
     Public Sub errmsg()
         Dim button As Object
-        Dim err, title As String
         Mysql = "SELECT srno, msg, icon, ISNULL(title,'') title, mod_no, vbdefaultbutton, vbyesno, seconds " & _
                   "  FROM hospital..errmsg " & _
                   "WHERE  mod_no = " & gv_mmodcode & " AND srno = " & gv_merrcode
@@ -138,10 +137,9 @@ Public Module GeneralModule
     End Sub
     Public Sub errmsg(ByVal gv_mmodcode As Int16, ByVal gv_merrcode As Int16)
         Dim button As Object
-        Dim err, title As String
         Mysql = "SELECT srno, msg, icon, ISNULL(title,'') title, mod_no, vbdefaultbutton, vbyesno, seconds " & _
                   "  FROM hospital..errmsg " & _
-                  "WHERE  mod_no = " & CInt(gv_mmodcode) & " AND srno = " & CInt(gv_merrcode)
+                  "WHERE  mod_no = " & gv_mmodcode & " AND srno = " & gv_merrcode
         GetDataReader(Mysql)
         If dr.HasRows = True Then
             Do While dr.Read
@@ -171,7 +169,7 @@ Public Module GeneralModule
 
         Mysql = "SELECT msg, ISNULL(title,'') title, vbyesno, icon, vbdefaultbutton " & _
                    "   FROM hospital..errmsg " & _
-                   "   WHERE  mod_no = " & CInt(gv_mmodcode) & " AND srno = " & CInt(gv_merrcode)
+                   "   WHERE  mod_no = " & gv_mmodcode & " AND srno = " & gv_merrcode
         GetDataReader(Mysql)
 
         If dr.HasRows = True Then
@@ -228,7 +226,7 @@ Public Module GeneralModule
         strInputDate = Replace(strInputDate, ".", "/")
 
         'Take the DDMMYYYY date apart
-        Dim i, j, k, mon, day, yr As Integer
+        Dim j, k, mon, day, yr As Integer
         j = InStr(strInputDate, "/") 'Returns the index of the first dash
         k = InStrRev(strInputDate, "/") 'Returns the index of the last dash
 
@@ -299,8 +297,6 @@ Public Module GeneralModule
 
         If DateAndTime.Day(dt) > DateAndTime.Day(dt1) Then
             intMV = intMV - 1
-        Else
-            intMV = intMV
         End If
         If intMV < 0 Then intMV = intMV + 12 : intYV = intYV - 1
         txty.Text = CStr(intYV)
@@ -315,8 +311,6 @@ Public Module GeneralModule
         Dim d1 As Date
         Const MinYear As Integer = 1850
         Const MaxYear As Integer = 2200
-        ' Variable declaration 
-        Dim mdyResult As Date
         Dim strInputDate As String
         strInputDate = strDt
         ' Remove all "." and "-" characters with "/" character.
@@ -324,12 +318,10 @@ Public Module GeneralModule
         strInputDate = Replace(strInputDate, ".", "/")
 
         'Take the DDMMYYYY date apart
-        Dim i, j, k, mon, intDay, yr As Integer
-        Dim mdy As String
+        Dim j, k, mon, intDay, yr As Integer
         j = InStr(strInputDate, "/") 'Returns the index of the first dash
         k = InStrRev(strInputDate, "/") 'Returns the index of the last dash
         Dim intYear, intMonth, Day1, Ytot, Mtot, Dtot As Integer
-        Dim DT As String
 
         If j = k Then ' Single /
 
@@ -603,7 +595,7 @@ ExitGetYMD:
     Private Function GetNetID(ByVal IntSrno As Integer) As String
         Dim strPath As String = ""
         Try
-            strQuery = "SELECT [PAth] + '\' + [tablename]  path from NETID where SRNO =" & Val(IntSrno.ToString) & ""
+            strQuery = "SELECT [PAth] + '\' + [tablename]  path from NETID where SRNO =" & IntSrno
             Dim drClone As Object
             drClone = GetDataReaderObj(strQuery)
             If drClone.HASROWS = True Then
@@ -658,7 +650,6 @@ ExitGetYMD:
             Next
         End If
         Ds.Dispose()
-        ChkSysLock = ChkSysLock
     End Function
     ''================================================================================
     'Name of Function: CalcROffDiff
@@ -731,7 +722,7 @@ ExitGetYMD:
         End If
     End Function
     Public Function CONVERT_TOWORD(ByVal amt As Double) As String
-        Dim mytens, n, finalamt As String
+        Dim n As String
         Dim i As Integer
         Dim amtfrmt() As String = Split(strCurr, "/")
         If amt = 0 Then Return ""
@@ -821,7 +812,7 @@ ExitGetYMD:
 
     End Function
     Public Function CONVERT_TOWORDnEW(ByVal amt As Double) As String
-        Dim mytens, n, finalamt As String
+        Dim n As String
         Dim i As Integer
         Dim amtfrmt() As String = Split(strCurr, "/")
         If amt = 0 Then Return ""
@@ -939,7 +930,7 @@ ExitGetYMD:
     Public Sub DefaultValue(ByVal CashDept As Object, ByVal WingCd As Object, ByVal ptnclscd As Object, Optional ByVal VouchDeptCd As Object = Nothing)
         Dim Typecd As String
         Dim ds As New DataSet
-        Dim UsrID, ComboText As String
+        Dim UsrID As String
         Dim i, j As Integer
         UsrID = GetSetting("SS-CareWorks", "Main", "UserId", "")
         Mysql = "select csh_dept_cd,wing_cd ,vch_chrg_cd,ptn_cls_cd from hospital..var_def where usr_id = '" & Replace(UsrID, "'", "''") & "'"
@@ -968,7 +959,7 @@ ExitGetYMD:
     End Sub
 
     Public Sub DefaultValue1(ByVal CashDept As TextBox, ByVal WingCd As TextBox, Optional ByVal VouchDeptCd As TextBox = Nothing)
-        Dim Typecd, UsrID As String
+        Dim UsrID As String
         Dim ds As New DataSet
         Dim i As Integer
         UsrID = GetSetting("SS-CareWorks", "Main", "UserId", "")
@@ -1189,8 +1180,7 @@ ExitGetYMD:
         ds.Dispose()
     End Function
     Public Sub NstSave(ByVal chrg_cd As Long, ByVal srv_cd As Long, ByVal Ip_No As Long, ByVal ReqNo As Long, ByVal vch_no As Long, ByVal Ref_no As Long, ByVal LabRefNo As Long)
-        Dim DB As New DBRequest
-        Dim P As New DBRequest.Parameter
+        Dim DB As DBRequest
         Dim obj As DBOraFactory
         Try
             obj = New DBOraFactory
@@ -1627,7 +1617,7 @@ Err_Line:
             nSpace = Space(vNum - Len(Trim(vString)))
             NumAlign2 = Trim(vString) & nSpace
         Else
-            vString = Left((vString), vNum)
+            vString = Left(vString, vNum)
             nSpace = Space(vNum - Len(Trim(vString)))
             NumAlign2 = Trim(vString) & nSpace
         End If
@@ -1639,7 +1629,7 @@ Err_Line:
             nSpace = Space(vNum - Len(Trim(vString)))
             NumAlign = nSpace & Trim(vString)
         Else
-            vString = Left((vString), vNum)
+            vString = Left(vString, vNum)
             nSpace = Space(vNum - Len(Trim(vString)))
             NumAlign = nSpace & Trim(vString)
         End If

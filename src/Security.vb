@@ -26,7 +26,6 @@ Public Module Security
     Public Const conPrint As Short = 3
     Public gv_AddExeParameter As String
     Public gv_SchemeCode As Short
-    Private ButtonTypes As Buttons
 
     Public Enum Buttons
         conSave = 1
@@ -227,10 +226,9 @@ Public Module Security
 
     End Function
     Public Function GetNetIDPath(ByVal IntSrno As Integer) As String
-        Dim objNetId As Object
         GetNetIDPath = ""
         Try
-            strQuery = " SELECT PATH ,tablename" & "" & " FROM NETID" & "" & " WHERE SRNO =" & Val(IntSrno.ToString) & "" & ""
+            strQuery = " SELECT PATH ,tablename FROM NETID WHERE SRNO =" & IntSrno
             F2Help.GetDataReader(strQuery, Databases.Hospital)
             If dr.hasrows = True Then
                 dr.read()
@@ -243,7 +241,6 @@ Public Module Security
             MsgBox(ex.Message, MsgBoxStyle.Critical, ex.Source)
         End Try
 
-        GetNetIDPath = GetNetIDPath.ToString()
     End Function
 
     Public Function checkbtn(ByVal iMod As Integer, ByRef bSave As Boolean, ByRef userid As String, ByRef bPrint As Boolean)
@@ -352,39 +349,8 @@ Public Module Security
     Public Sub CheckSecurity(ByVal SrNo As Integer, Optional ByRef strParameter As String = "", Optional ByVal Wait As Boolean = False)
 
         Dim sReg As String
-        Dim lvAccess
-        Dim lvSave
-        Dim lvDelete
-        Dim lvPrint
-        Dim strComputer As String
-        Dim strPath As String
-        Dim WshNetwork
-        Dim varDefpath As Object
-        Dim obj As Object
-        Dim ProcessId As Object
-        Dim osx As Object
-        Dim v_Sql As Object
-        Dim binaryName As String
-        Dim v_Path As Object
-        Dim v_StrId As Object
-        Dim v_Str As Object
-        Dim v_PrintStr As Object
-        Dim v_FileStr As Object
-        Dim v_PrintObj As Object
-        Dim LvFileStr As Object
-        Dim LvPrintStr As Object
-        Dim LvPrintObj As Object
-        Dim v_ModObj As Object
-        Dim v_FetchSql As Object
-        Dim v_Access As Object
-        Dim v_Query As Object
-        Dim v_Result As Object
-        Dim v_TContent As Object
         Dim Command As String
-        Dim configFile As Object
         Dim lvSql As Object
-        Dim v_RtnValue As Object
-        Dim v_LvResult As Object
         Dim drE As Object
 
         sReg = ""
@@ -424,7 +390,6 @@ Public Module Security
                 F2Help.CloseDataReader(drE)
                 Exit Sub
             End If
-            configFile = drE.item("path") & "\" & drE.item("tablename")
             If drE.item("path") & drE.item("tablename") <> "" Then
 
                 Command = Shell("" & drE.item("path") & "\" & drE.item("tablename") & " " & sReg & v_Output, vbNormalFocus, Wait)

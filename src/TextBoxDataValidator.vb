@@ -14,7 +14,6 @@ Public Module TextBoxDataValidator
         NumericDecimalWithMinusSign = 10
 
     End Enum
-    Dim ValidationType As ValidationTypes
     ''' <summary>
     ''' The separators and currency symbol are read once, when the module first loads. A culture
     ''' change after that is not picked up. CChar uses only the first character of each.

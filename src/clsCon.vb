@@ -58,7 +58,6 @@ Public Class clsCon
         ' Open throws when it fails, so this function either returns True or raises an exception.
         ' It never returns False.
         cnn.Open()
-        GV_PRODUCTNAME = GV_PRODUCTNAME
         ReadReg()
         Return True
     End Function

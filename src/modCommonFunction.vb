@@ -96,10 +96,10 @@ Public Module modCommonFunction
     ''' </summary>
     Public Sub setForm(ByRef frm As System.Windows.Forms.Form)
 
-        frm.Text = (GV_PRODUCTNAME)
+        frm.Text = GV_PRODUCTNAME
 
         Try
-            Mysql = "select submodname from hospital.dbo.module (nolock)  where modcd = " & (gv_modcd) & " and submodcd = " & (gv_submodcd) & ""
+            Mysql = "select submodname from hospital.dbo.module (nolock)  where modcd = " & gv_modcd & " and submodcd = " & gv_submodcd
             GetDataReader(Mysql, Databases.Hospital)
 
             If dr.hasrows = True Then
@@ -126,9 +126,9 @@ Public Module modCommonFunction
     Public Sub setForm(ByRef frm As System.Windows.Forms.Form, ByRef RightSideLabelName As System.Windows.Forms.Label)
 
 
-        frm.Text = (GV_PRODUCTNAME)
+        frm.Text = GV_PRODUCTNAME
 
-        Mysql = "select submodname from module  where modcd = " & (gv_modcd) & " and submodcd = " & (gv_submodcd) & ""
+        Mysql = "select submodname from module  where modcd = " & gv_modcd & " and submodcd = " & gv_submodcd
         GetDataReader(Mysql, Databases.Hospital)
 
         If dr.hasrows = True Then
