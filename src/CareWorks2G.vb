@@ -149,7 +149,7 @@ Public Module CareWorks2G
         Dim modulename As String
         Dim filename As String
         Try
-            Mysql = "select * from helpid where helpid = " & HelpID & ""
+            Mysql = "select * from helpid where helpid = " & HelpID
             clsgen1 = F2Help.GetDataset(Mysql, Databases.Hospital)
             If clsgen1.Tables(0).Rows.Count > 0 Then
                 For i = 0 To clsgen1.Tables(0).Rows.Count - 1
@@ -333,7 +333,9 @@ Public Module CareWorks2G
         Try
             CopyRt = "Contoso Medisoft Inc"
             CompRate = False
-            If CalDefScheme(iSchemeCd) = True Then : CompRate = True : Exit Function
+            If CalDefScheme(iSchemeCd) = True Then
+                CompRate = True
+                Exit Function
             End If
 
             If Val(lvArCd) <> 0 Then
@@ -439,7 +441,9 @@ Public Module CareWorks2G
         Try
             CopyRt = "Contoso Medisoft Inc"
             CompRate = False
-            If CalDefScheme(iSchemeCd) = True Then : CompRate = True : Exit Function
+            If CalDefScheme(iSchemeCd) = True Then
+                CompRate = True
+                Exit Function
             End If
 
             If Val(lvArCd) <> 0 Then
@@ -539,7 +543,9 @@ Public Module CareWorks2G
         Dim iSchemeCd As Short
         Try
             CompRateMst = False
-            If CalDefScheme(iSchemeCd) = True Then : CompRateMst = True : Exit Function
+            If CalDefScheme(iSchemeCd) = True Then
+                CompRateMst = True
+                Exit Function
             End If
 
             If Val(lvArCd) <> 0 Then
@@ -550,7 +556,6 @@ Public Module CareWorks2G
             End If
 
 
-            strsql = ""
             strsql = "Select chrg_cd,srv_cd ,chrg_cd_cmpnt ,srv_cd_cmpnt from srv_cmpnt where " & _
            "Scheme_Cd = " & iSchemeCd & " and  " & _
            "chrg_cd = " & Val(lvChrgCd) & "  and " & _

@@ -1499,7 +1499,7 @@ Err_Line:
     Public Function setCurrencyByCode(ByVal CurrencyCode As Integer) As String
         Dim ds As New DataSet, iCnt As Integer
         Dim Str As String = ""
-        Mysql = "select * from Hospital..CurrencySetupMst WHERE Curr_Code = " & CurrencyCode & ""
+        Mysql = "select * from Hospital..CurrencySetupMst WHERE Curr_Code = " & CurrencyCode
         'Return valu Curr_Code,Symbol,CurrName,CurrConversion,DecimalName,Detflag 
         ds = GetDataset(Mysql, Databases.Hospital)
         If ds.Tables(0).Rows.Count > 0 Then

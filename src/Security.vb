@@ -355,7 +355,7 @@ Public Module Security
 
         sReg = ""
         On Error GoTo Vberr
-        lvSql = " select ModCd,SubModCd,path,Defpath ,tablename from module a ,netid b where a.netid = b.srno " & " And b.srno =" & SrNo & ""
+        lvSql = " select ModCd,SubModCd,path,Defpath ,tablename from module a ,netid b where a.netid = b.srno  And b.srno =" & SrNo
 
         Mysql = lvSql
         drE = F2Help.GetDataReaderObj(Mysql, Databases.Hospital)
