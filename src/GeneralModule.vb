@@ -164,7 +164,6 @@ Public Module GeneralModule
 
     Public Sub errmsg(ByVal gv_mmodcode As Int16, ByVal gv_merrcode As Int16, ByVal ParamArray Args() As String)
         Dim button As Integer
-        Dim err As String = ""
         Dim title As String = ""
 
         Mysql = "SELECT msg, ISNULL(title,'') title, vbyesno, icon, vbdefaultbutton " & _
@@ -1219,7 +1218,6 @@ ExitGetYMD:
     End Sub
     Public Sub NstService(ByVal chrg_cd As Long, ByVal Ip_No As Long, ByVal ReqNo As Long, ByVal Lst As ListBox)
         Dim ds As New DataSet, i As Integer
-        Dim Itemstr As String = ""
         Mysql = "select  tst_code, srv_desc from hospital..nst_tst_ord_det a, hospital..srv_mst b " & _
                 " Where Ip_No = " & Val(Ip_No) & " And a.Chrg_cd = " & Val(chrg_cd) & " And req_no = " & Val(ReqNo) & _
                 " and tst_code = srv_Cd and a.chrg_CD = b.chrg_cd and ord_status <> 5"
