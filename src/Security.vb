@@ -349,7 +349,7 @@ Public Module Security
     Public Sub CheckSecurity(ByVal SrNo As Integer, Optional ByRef strParameter As String = "", Optional ByVal Wait As Boolean = False)
 
         Dim sReg As String
-        Dim Command As String
+        Dim ProcessId As String
         Dim lvSql As Object
         Dim drE As Object
 
@@ -392,7 +392,7 @@ Public Module Security
             End If
             If drE.item("path") & drE.item("tablename") <> "" Then
 
-                Command = Shell("" & drE.item("path") & "\" & drE.item("tablename") & " " & sReg & v_Output, vbNormalFocus, Wait)
+                ProcessId = Shell("" & drE.item("path") & "\" & drE.item("tablename") & " " & sReg & v_Output, vbNormalFocus, Wait)
 
             Else
                 MsgBox("Module You Have Selected Is Not Active At The Movement , Please Contact Your System Administrator !!", _
